@@ -262,7 +262,7 @@ Public Class clsAdvFrmMaster
         End Set
     End Property
     ''' <summary>パスワード</summary>
-    <Xml.Serialization.XmlIgnore()> _
+    <System.Xml.Serialization.XmlIgnore()> _
     Public Property DecodePassword() As String
         Get
             ' Decrypts on every read, using the stored salt. pstrConnectionString calls this
@@ -322,7 +322,7 @@ Public Class clsAdvFrmMaster
     End Property
 #Region "MasterConnectString"
     ''' <summary>データベース接続文字列？</summary>
-    <Xml.Serialization.XmlIgnore()> _
+    <System.Xml.Serialization.XmlIgnore()> _
     Public ReadOnly Property pstrConnectionString() As String
         Get
             ' Decrypts the password and builds the string on every read. XmlIgnore keeps the
@@ -799,7 +799,7 @@ Public Class clsAdvFrmMaster
         End Try
     End Sub
     ''' <summary>odd=奇数行？</summary>
-    <Xml.Serialization.XmlIgnore()> _
+    <System.Xml.Serialization.XmlIgnore()> _
     Private ReadOnly Property mGetListRowClass() As Object
         Get
             ' This getter changes state: each read moves the row counter, so it must be read
@@ -1061,7 +1061,7 @@ Public Class clsAdvFrmMaster
         Return System.Text.RegularExpressions.Regex.IsMatch(vstrColumn, "^[\w\.]+$")
     End Function
     ''' <summary>検索条件数</summary>
-    <Xml.Serialization.XmlIgnore()> _
+    <System.Xml.Serialization.XmlIgnore()> _
     Public Property mintWhereCreateCount() As Integer
         Get
             ' Reading this property changes it: the counter is incremented before it is
@@ -1369,7 +1369,7 @@ Public Class clsAdvFrmMaster
 
 #Region "検索条件のor/And条件"
     Private _mintSearchIDCount As Integer = 0
-    <Xml.Serialization.XmlIgnore()> _
+    <System.Xml.Serialization.XmlIgnore()> _
     Public Property mintSearchIDCount() As Integer
         Get
             ' Same pattern as mintWhereCreateCount: each read returns the next number, so

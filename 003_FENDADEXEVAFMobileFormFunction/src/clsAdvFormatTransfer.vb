@@ -60,7 +60,7 @@ Public Class clsAdvFormatTransfer
     ''' inputs get a number check with 0 decimals and a limit of pintMaxLength; other controls go to
     ''' the base class.
     ''' </summary>
-    Public Overrides Sub mSetReadWriteState(ByRef robjControl As System.Web.UI.Control, ByVal vblnIsReadOnly As Boolean, ByVal venumInputType As FENDADEX.EV.AF.Form.Function.clsDefinition.enumInputType, ByVal vstrDetailCountFormat As String, ByVal vintIndex As System.Nullable(Of Integer))
+    Public Overrides Sub mSetReadWriteState(ByRef robjControl As System.Web.UI.Control, ByVal vblnIsReadOnly As Boolean, ByVal venumInputType As clsDefinition.enumInputType, ByVal vstrDetailCountFormat As String, ByVal vintIndex As System.Nullable(Of Integer))
 
         If vblnIsReadOnly Then
             Return

@@ -27,7 +27,7 @@ Public MustInherit Class clsAdvHTMLCustomBase
     ''' array is Nothing.
     ''' </summary>
     Public Shared Function mGetHTMLCustom(venumAddType As clsDefinition.enumHTMLAttributeAddType, vaobjHTMLCustom As clsAdvHTMLCustomBase()) As clsAdvHTMLCustomBase()
-        Return vaobjHTMLCustom.Where(Of clsAdvHTMLCustomBase)(Function(p) p.penumHTMLAttributeAddType = venumAddType Or p.penumHTMLAttributeAddType = clsDefinition.enumHTMLAttributeAddType.All).ToArray
+        Return vaobjHTMLCustom.Where(Function(p) p.penumHTMLAttributeAddType = venumAddType Or p.penumHTMLAttributeAddType = clsDefinition.enumHTMLAttributeAddType.All).ToArray
     End Function
     Public Overloads Sub mHTMLCustomAdd(ByRef robjForm As HtmlForm, venumAddType As clsDefinition.enumHTMLAttributeAddType, vstrCtrlName As String, vstrLanguageCode As String)
         ' An empty or Nothing control name does nothing.
