@@ -119,6 +119,12 @@ Module basAdvGeneDefine
     '計算の桁数文字列
     Public Const ADV_STR_MAX_CALC As String = "99999999999999"
 
+    'ラベルブロックのリンク（{0}：URL、{1}：テキスト）
+    Public Const WFS_STR_HTML_LBL_LINK As String = "<a href=""{0}"">{1}</a>"
+    'マスタ参照の初期値（テキスト幅、参照ボタン名）
+    Public Const ADV_INT_MASTER_REFER_TEXT_SIZE As Integer = 150
+    Public Const ADV_STR_MASTER_REFER_BUTTON_NAME As String = "参照"
+
     Public Const ADV_INT_DB_SQLSERVER As Short = 1
     Public Const ADV_INT_DB_ORACLE As Short = 2
     Public Const ADV_INT_DB_ACCESS As Short = 3

@@ -46,6 +46,49 @@ Public Module basAdvEditCommon
         DMAttribute = 14
     End Enum
 
+    ''' <summary>クリップボードに保持する編集対象の種類（clsAdvClipboardData.pshtKind）</summary>
+    Enum enumEditKind
+        CtrlKind = 1
+        MultiLineKind = 2
+        BlockKind = 3
+    End Enum
+
+    ''' <summary>ブロック区分（clsAdvBlockBase.pshtKind）</summary>
+    Enum enumAdvBlockKind
+        detailLine = 1
+    End Enum
+
+    ''' <summary>グリッドの表示タイプ（clsAdvEditWork.pshtGridViewType）</summary>
+    Enum GRID_VIEWTYPE
+        Line = 0
+        Point = 1
+    End Enum
+
+    ''' <summary>ラジオボタンの初期選択状態（pshtInitial）</summary>
+    Enum ControlCheckStatus
+        enumUnkown = -1
+    End Enum
+
+    ''' <summary>テキストボックスの文字種（pshtCharKind）。新規テキストボックスは全角可（2）。</summary>
+    Enum enumCharKindType
+        ZenKaku = 2
+    End Enum
+
+    ''' <summary>関連申請の起動フォーム（clsCtrlReference.pshtForm）</summary>
+    Enum enumReferenceFormType
+        Appointed = 1
+    End Enum
+
+    ''' <summary>表紙リンク使用（clsForm.pintVFLink）</summary>
+    Enum enumVFLinkType
+        VFLink = 1
+    End Enum
+
+    ''' <summary>起票済み画面登録方式（clsForm.pshtDMDisplayForm）</summary>
+    Enum enumDispFormType
+        Display = 1
+    End Enum
+
     Enum enumDBColumnDataType
         CharType = 0
         NumberType = 1

@@ -81,7 +81,7 @@ Public Class clsAdvBranchData
             ' must be a clsForm.
             Dim objForm As Base.clsForm = CType(IIf(vobjForm Is Nothing, basAdvEditCommon.pobjAdvForm, vobjForm), _
                                                 Base.clsForm)
-            If Me.pshtCtrlType = basAdvEditCommon.enumControlType.SingleRadioGroup Then
+            If Me.pshtCtrlType = basAdvEditCommon.enumControlType.RadioButtonControl Then
                 ' For a radio group the control name holds "groupKeyID,radioKeyID". For
                 ' example, "g1,r2", where r2 is the second radio, returns 2.
                 Dim aControlID() As String = _

@@ -44,13 +44,13 @@ Public Class clsAdvClipboard
                 objEdit.pshtKind = basAdvEditCommon.enumEditKind.CtrlKind
                 Dim objAdvCtrl As clsAdvCtrlBase
                 Select Case basAdvEditCommon.pobjAdvSelect.pshtSelectCtrlType
-                    Case basAdvEditCommon.enumControlType.TextControl
+                    Case basAdvEditCommon.enumControlType.TextBoxControl
                         objAdvCtrl = New clsAdvTextCtrl
 
                     Case basAdvEditCommon.enumControlType.TextAreaControl
                         objAdvCtrl = New clsAdvTextAreaCtrl
 
-                    Case basAdvEditCommon.enumControlType.DropDownControl
+                    Case basAdvEditCommon.enumControlType.DropDownListControl
                         objAdvCtrl = New clsAdvDropDownCtrl
 
                     Case basAdvEditCommon.enumControlType.DateControl
@@ -59,25 +59,22 @@ Public Class clsAdvClipboard
                     Case basAdvEditCommon.enumControlType.CheckBoxControl
                         objAdvCtrl = New clsAdvCheckBoxCtrl
 
-                    Case basAdvEditCommon.enumControlType.RadiusButtonControl
+                    Case basAdvEditCommon.enumControlType.RadioButtonControl
                         objAdvCtrl = New clsAdvRadioButtonCtrl
 
-                    Case basAdvEditCommon.enumControlType.CalculationControl
+                    Case basAdvEditCommon.enumControlType.CalcControl
                         objAdvCtrl = New clsAdvCalcTextCtrl
 
                     Case basAdvEditCommon.enumControlType.JobNoControl
                         objAdvCtrl = New clsAdvJobNumCtrl
 
-                    Case basAdvEditCommon.enumControlType.RouteFinderControl
+                    Case basAdvEditCommon.enumControlType.RouteControl
                         objAdvCtrl = New clsAdvRouteFinderCtrl
                     Case basAdvEditCommon.enumControlType.MasterReferControl
                         objAdvCtrl = New clsAdvMasterReferCtrl
                     Case basAdvEditCommon.enumControlType.ReferenceControl
                         objAdvCtrl = New clsAdvReferenceCtrl
-                    Case basAdvEditCommon.enumControlType.None _
-                    , basAdvEditCommon.enumControlType.ImageControl _
-                    , basAdvEditCommon.enumControlType.CorrectedControl _
-                    , basAdvEditCommon.enumControlType.ButtonControl
+                    Case basAdvEditCommon.enumControlType.DummyControl
                         ' These types and any unknown type cannot be copied. The method leaves
                         ' without touching the clipboard, which keeps its earlier content.
                         Exit Sub
@@ -85,11 +82,11 @@ Public Class clsAdvClipboard
                         Exit Sub
                 End Select
 
-                If basAdvEditCommon.pobjAdvSelect.pshtSelctBlockType = basAdvEditCommon.enumBlockType.MultiLineBlock Then
+                If basAdvEditCommon.pobjAdvSelect.pshtSelctBlockType = clsDefinition.enumBlockType.MultiLineBlock Then
                     'Entity作成
                     Dim lngMulti As clsBlockMultiLine = DirectCast(basAdvEditCommon.pobjAdvForm.pobjBlock(shtBlock).pobjBlock, clsBlockMultiLine)
                     'View作成
-                    objAdvCtrl.pCopy(ref_obj:=basAdvEditCommon.pobjAdvBlockLayout. _
+                    objAdvCtrl.pCopy(basAdvEditCommon.pobjAdvBlockLayout. _
                                                    pobjBlock(shtBlock).pobjBlock.pobjCtrl(shtLine). _
                                                    pobjCtrl(shtLineItem). _
                                                    pobjCtrl(shtCtrl).pobjCtrl)
@@ -98,13 +95,13 @@ Public Class clsAdvClipboard
                     ' is read at shtCtrl. The two collections are indexed one apart here, so
                     ' change both indexes together.
                     objEdit.pobjEntity = lngMulti.pobjLine(shtLine).pobjItem(shtLineItem).pobjControl(shtCtrl + 1).Clone()
-                ElseIf basAdvEditCommon.pobjAdvSelect.pshtSelctBlockType = basAdvEditCommon.enumBlockType.DetailBlock Then
+                ElseIf basAdvEditCommon.pobjAdvSelect.pshtSelctBlockType = clsDefinition.enumBlockType.DetailBlock Then
                     ' For a detail block, the view control is always taken from item 1 of the line
                     ' and the entity from the line's column. pshtSelectLineItem is not used on
                     ' this path.
                     Dim lngBlock As clsBlockDetail = DirectCast(basAdvEditCommon.pobjAdvForm.pobjBlock(shtBlock).pobjBlock, clsBlockDetail)
                     'View作成
-                    objAdvCtrl.pCopy(ref_obj:=basAdvEditCommon.pobjAdvBlockLayout. _
+                    objAdvCtrl.pCopy(basAdvEditCommon.pobjAdvBlockLayout. _
                                                    pobjBlock(shtBlock).pobjBlock.pobjCtrl(shtLine). _
                                                    pobjCtrl(1). _
                                                    pobjCtrl(shtCtrl).pobjCtrl)
@@ -117,13 +114,13 @@ Public Class clsAdvClipboard
             ElseIf basAdvEditCommon.pobjAdvSelect.pshtSelectLine <> CShort(0) Then
                 ' Only a line of a multi-line block is copied. A line selected in any other block
                 ' type copies nothing.
-                If basAdvEditCommon.pobjAdvSelect.pshtSelctBlockType = basAdvEditCommon.enumBlockType.MultiLineBlock Then
+                If basAdvEditCommon.pobjAdvSelect.pshtSelctBlockType = clsDefinition.enumBlockType.MultiLineBlock Then
 
                     Dim objMultiLine As clsBlockMultiLine = DirectCast(basAdvEditCommon.pobjAdvForm.pobjBlock(shtBlock).pobjBlock, clsBlockMultiLine)
 
                     Dim objAdvLine As New clsAdvMultiLineCtrl
                     objEdit.pshtKind = basAdvEditCommon.enumEditKind.MultiLineKind
-                    objAdvLine.pCopy(ref_obj:=basAdvEditCommon.pobjAdvBlockLayout.pobjBlock(shtBlock).pobjBlock.pobjCtrl(shtLine))
+                    objAdvLine.pCopy(basAdvEditCommon.pobjAdvBlockLayout.pobjBlock(shtBlock).pobjBlock.pobjCtrl(shtLine))
                     objEdit.pobjEntity = objMultiLine.pobjLine(shtLine).Clone(Of clsMultiLineCtrl)()
                     objEdit.pobjView = objAdvLine
 
@@ -136,7 +133,7 @@ Public Class clsAdvClipboard
                 ' This is reached with no control or line selected. The whole selected block is
                 ' copied, as a view copy plus a cloned entity.
                 objEdit.pshtKind = basAdvEditCommon.enumEditKind.BlockKind
-                objAdvBlock.pCopy(ref_obj:= _
+                objAdvBlock.pCopy( _
                                   basAdvEditCommon.pobjAdvBlockLayout. _
                                   pobjBlock(basAdvEditCommon.pobjAdvSelect.pshtSelctBlock))
 
@@ -246,7 +243,7 @@ Public Class clsAdvClipboard
                             End If
                         Case basAdvEditCommon.enumEditKind.MultiLineKind
                             If basAdvEditCommon.pobjAdvSelect.pshtSelctBlock <> 0 And _
-                               basAdvEditCommon.pobjAdvSelect.pshtSelctBlockType = basAdvEditCommon.enumBlockType.MultiLineBlock And _
+                               basAdvEditCommon.pobjAdvSelect.pshtSelctBlockType = clsDefinition.enumBlockType.MultiLineBlock And _
                                basAdvEditCommon.pobjAdvSelect.pshtSelectCtrl = 0 Then
 
                                 Dim lineClone As clsMultiLineCtrl = objClip.pobjEntity.Clone(Of clsMultiLineCtrl)()
@@ -278,7 +275,7 @@ Public Class clsAdvClipboard
                                 Dim intSelectLine As Short = basAdvEditCommon.pobjAdvSelect.pshtSelectLine
                                 Dim intSelectItem As Short = basAdvEditCommon.pobjAdvSelect.pshtSelectLineItem
 
-                                If basAdvEditCommon.pobjAdvSelect.pshtSelctBlockType = basAdvEditCommon.enumBlockType.MultiLineBlock Then
+                                If basAdvEditCommon.pobjAdvSelect.pshtSelctBlockType = clsDefinition.enumBlockType.MultiLineBlock Then
 
                                     If intSelectBlock > 0 And intSelectLine > 0 And intSelectItem > 0 Then
 
@@ -333,8 +330,8 @@ Public Class clsAdvClipboard
                                        intCopyCtrlKind = basAdvEditCommon.enumControlType.DateControl And _
                                        intSelectItemCnt = 1 Then
                                         Return True
-                                    ElseIf intOutCount = clsDefinition.enumControlType.RadiusButtonControl And _
-                                           intCopyCtrlKind = clsDefinition.enumControlType.RadiusButtonControl And _
+                                    ElseIf intOutCount = basAdvEditCommon.enumControlType.RadioButtonControl And _
+                                           intCopyCtrlKind = basAdvEditCommon.enumControlType.RadioButtonControl And _
                                            intSelectItemCnt < 20 Then
                                         Return True
                                     End If
@@ -414,7 +411,7 @@ Public Class clsAdvClipboard
                             ' before the attempt and mUndoClear runs after a refusal. With no
                             ' block selected, layout then restarts from the last index,
                             ' pobjBlock.Length - 1.
-                            blnAddFlg = basAdvEditCommon.pobjAdvBlockLayout.AddBlockObject(ref_obj:=objEntity.pobjView)
+                            blnAddFlg = basAdvEditCommon.pobjAdvBlockLayout.AddBlockObject(objEntity.pobjView)
                             If blnAddFlg = True Then
 
                                 'Entity追加
@@ -436,7 +433,7 @@ Public Class clsAdvClipboard
                             Dim blnAddFlg As Boolean
                             ' With a block selected, no relayout runs after the add; the selection
                             ' is cleared instead.
-                            blnAddFlg = basAdvEditCommon.pobjAdvBlockLayout.AddBlockObject(ref_obj:=objEntity.pobjView)
+                            blnAddFlg = basAdvEditCommon.pobjAdvBlockLayout.AddBlockObject(objEntity.pobjView)
                             If blnAddFlg = True Then
 
                                 'Entity追加
@@ -454,7 +451,7 @@ Public Class clsAdvClipboard
                     '多段行の場合の貼付判断を追加
                     'プロパティに複数行を選択中の場合の情報を追加する必要あり
                     If basAdvEditCommon.pobjAdvSelect.pshtSelctBlock <> 0 And _
-                        basAdvEditCommon.pobjAdvSelect.pshtSelctBlockType = basAdvEditCommon.enumBlockType.MultiLineBlock And _
+                        basAdvEditCommon.pobjAdvSelect.pshtSelctBlockType = clsDefinition.enumBlockType.MultiLineBlock And _
                         basAdvEditCommon.pobjAdvSelect.pshtSelectCtrl = 0 Then
                         ' shtHeight starts at 0 and is filled by AddLineObject through ref_hei
                         ' with the height the block grew by.
@@ -467,7 +464,7 @@ Public Class clsAdvClipboard
 
                             '行オブジェクトを追加する
                             If basAdvEditCommon.pobjAdvBlockLayout.pobjBlock(basAdvEditCommon.pobjAdvSelect.pshtSelctBlock). _
-                               pobjBlock.AddLineObject(ref_obj:=objEntity.pobjView, ref_hei:=shtHeight) = True Then
+                               pobjBlock.AddLineObject(objEntity.pobjView, shtHeight) = True Then
 
                                 basAdvEditCommon.pobjFormController.AddMultiLineObj(DirectCast(objEntity.pobjEntity, AdvFormEditor.Entity.Line.clsMultiLineCtrl))
 
@@ -502,7 +499,7 @@ Public Class clsAdvClipboard
 
                             '行オブジェクトを追加する
                             If basAdvEditCommon.pobjAdvBlockLayout.pobjBlock(basAdvEditCommon.pobjAdvSelect.pshtSelctBlock). _
-                               pobjBlock.AddLineObject(ref_obj:=objEntity.pobjView, ref_hei:=shtHeight) = True Then
+                               pobjBlock.AddLineObject(objEntity.pobjView, shtHeight) = True Then
 
                                 'Entityに追加
                                 If shtHeight <> 0 Then
@@ -550,7 +547,7 @@ Public Class clsAdvClipboard
                         Dim intSelectLine As Short = basAdvEditCommon.pobjAdvSelect.pshtSelectLine
                         Dim intSelectItem As Short = basAdvEditCommon.pobjAdvSelect.pshtSelectLineItem
 
-                        If basAdvEditCommon.pobjAdvSelect.pshtSelctBlockType = basAdvEditCommon.enumBlockType.MultiLineBlock Then
+                        If basAdvEditCommon.pobjAdvSelect.pshtSelctBlockType = clsDefinition.enumBlockType.MultiLineBlock Then
 
                             ' With no control selected, the same view add is used as in the branch
                             ' below, plus the radio button carriage-return setting.
@@ -562,7 +559,7 @@ Public Class clsAdvClipboard
 
                                 If DirectCast(basAdvEditCommon.pobjAdvBlockLayout.pobjBlock(intSelectBlock).pobjBlock. _
                                     pobjCtrl(intSelectLine).pobjCtrl(intSelectItem), clsAdvMultiLineItemCtrl). _
-                                    AddCtrlObject(ref_obj:=objEntity.pobjView, ref_hei:=shtHeight) Then
+                                    AddCtrlObject(objEntity.pobjView, shtHeight) Then
                                     '行オブジェクトの拡張分後ろのブロック調整
 
                                     If shtHeight <> 0 Then
@@ -580,7 +577,7 @@ Public Class clsAdvClipboard
                                     ' The entity array is inspected before AddMultiLineCtrlObj
                                     ' below, so its UBound reflects the item before this paste.
                                     ' Keep this test above that call.
-                                    If (objEntity.pobjentity.pshtType = clsDefinition.enumControlType.RadiusButtonControl) And (UBound(lngMulti.pobjLine(intSelectLine).pobjItem(intSelectItem).pobjControl) < 2) Then
+                                    If (objEntity.pobjentity.pshtType = basAdvEditCommon.enumControlType.RadioButtonControl) And (UBound(lngMulti.pobjLine(intSelectLine).pobjItem(intSelectItem).pobjControl) < 2) Then
                                         '複数配置の場合の改行ON/OFF
                                         objEntity.pobjentity.pobjCtrl.pblnCarriageReturn = False
                                     End If
@@ -598,7 +595,7 @@ Public Class clsAdvClipboard
 
                                 If DirectCast(basAdvEditCommon.pobjAdvBlockLayout.pobjBlock(intSelectBlock).pobjBlock. _
                                     pobjCtrl(intSelectLine).pobjCtrl(intSelectItem), clsAdvMultiLineItemCtrl). _
-                                    AddCtrlObject(ref_obj:=objEntity.pobjView, ref_hei:=shtHeight) Then
+                                    AddCtrlObject(objEntity.pobjView, shtHeight) Then
                                     '行オブジェクトの拡張分後ろのブロック調整
 
                                     If shtHeight <> 0 Then

@@ -67,7 +67,7 @@ Partial Public Class clsAdvGenerateMobileMain
                         ) As Boolean
         Dim blnRtn As Boolean = True
 
-        Dim objAdvFormDB As FENDADEX.EV.AF.Form.[Function].clsAdvFormDBAccess = Nothing
+        Dim objAdvFormDB As FENDADEX.EV.AF.Mobile.Form.Function.clsAdvFormDBAccess = Nothing
 
         Try
 

@@ -28,9 +28,9 @@ Public Class clsAdvMasterData
 	Private mshtColmnType As Short = 0                  '条件(3:文字、1:数値)
 	Private mstrConnectString As String = ""
 	Private mblnDetail As Boolean = False
-	Private menumTableViewType As FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumTableViewType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumTableViewType.NormalType
+	Private menumTableViewType As FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumTableViewType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumTableViewType.Table
        Private mstrSchemaName As String = ""
-       Private menumRefAuthType As FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.DataBaseAuth
+       Private menumRefAuthType As FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.AuthSQL
 
 #Region "プロパティ"
 	''' <summary>
@@ -41,9 +41,9 @@ Public Class clsAdvMasterData
 		Get
 			Select Case mshtMasterType
 				Case 1
-					Return clsAdvFrmMaster.enumDBType.MSSqlServer
+					Return clsAdvFrmMaster.enumDBType.SQLServer
 				Case 4
-					Return clsAdvFrmMaster.enumDBType.MSDB2
+					Return clsAdvFrmMaster.enumDBType.DB2
 				Case 2
 					Return clsAdvFrmMaster.enumDBType.Oracle
 
@@ -172,7 +172,7 @@ Public Class clsAdvMasterData
 
                        ' Example with server "SRV01", user "u1", password "p1" and an empty
                        ' database name: "Provider=SQLOLEDB;server=SRV01;uid=u1;pwd=p1;".
-                       If menumRefAuthType = clsAdvFrmMaster.enumRefDBAuthType.DataBaseAuth Then
+                       If menumRefAuthType = clsAdvFrmMaster.enumRefDBAuthType.AuthSQL Then
 
                            mstrConnectString = "Provider=SQLOLEDB;server=" & mstrDBName.Trim & ";uid=" & _
                                                mstrUserName.Trim & ";pwd=" & mstrPassword.Trim & ";"
@@ -285,7 +285,7 @@ Public Class clsAdvMasterData
            objMaster.pstrConnectString = pstrConnectString
            objMaster.pblnDetail = mblnDetail
            objMaster.penumTableViewType = menumTableViewType
-           objMaster.penumRefAuthType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.DataBaseAuth
+           objMaster.penumRefAuthType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.AuthSQL
            objMaster.pstrSchemaName = mstrSchemaName
        End Sub
 End Class

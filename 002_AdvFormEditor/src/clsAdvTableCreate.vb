@@ -77,32 +77,32 @@ Public Class clsAdvTableCreate
     ''' <remarks></remarks>
     Public Shared Function mGetCreateTableSQL(ByVal vstrTableName As String, ByVal vobjCtrlList As IEnumerable(Of AdvFormEditor.Entity.Control.clsControl)) As String
 
-        Dim enumDBTableType As FENDADEX.EV.AF.Form.Function.clsDefinition.enumDBTableType
+        Dim enumDBTableType As FENDADEX.EV.AF.Mobile.Form.Function.clsDefinition.enumDBTableType
 
-        ' An empty list, any multi-line block or any DetailSum control gives Agenda. Only a
-        ' non-empty list with none of these gives Unique.
+        ' An empty list, any multi-line block or any DetailSum control gives Main. Only a
+        ' non-empty list with none of these gives Detail.
         If vobjCtrlList.Count = 0 Then
             '単票テーブルは除外
-            enumDBTableType = FENDADEX.EV.AF.Form.Function.clsDefinition.enumDBTableType.Agenda
+            enumDBTableType = FENDADEX.EV.AF.Mobile.Form.Function.clsDefinition.enumDBTableType.Main
         Else
             'ヘッダー以外にトリガとなる複数行ブロックが一つでもある場合はアジェンダテーブル作成
             Dim objGridList As IEnumerable(Of AdvFormEditor.Entity.Control.clsControl) = From p In vobjCtrlList Where p.penumBlockType = clsDefinition.enumBlockType.MultiLineBlock
             If objGridList.Count > 0 Then
-                enumDBTableType = FENDADEX.EV.AF.Form.Function.clsDefinition.enumDBTableType.Agenda
+                enumDBTableType = FENDADEX.EV.AF.Mobile.Form.Function.clsDefinition.enumDBTableType.Main
             Else
                 '複数行のイベントサマリが作成されている場合
                 If (From p In vobjCtrlList Where p.pshtType = enumControlType.DetailSum).Any Then
                     'アジェンダテーブル作成
-                    enumDBTableType = FENDADEX.EV.AF.Form.Function.clsDefinition.enumDBTableType.Agenda
+                    enumDBTableType = FENDADEX.EV.AF.Mobile.Form.Function.clsDefinition.enumDBTableType.Main
                 Else
                     '単票テーブル作成
-                    enumDBTableType = FENDADEX.EV.AF.Form.Function.clsDefinition.enumDBTableType.Unique
+                    enumDBTableType = FENDADEX.EV.AF.Mobile.Form.Function.clsDefinition.enumDBTableType.Detail
                 End If
             End If
         End If
 
-        ' Agenda has ADV_FLOW_STAT and is keyed on ADV_FLOW_JOBNO alone, so it holds one row per
-        ' job. Unique has ADV_RECINDEX instead and is keyed on (ADV_FLOW_JOBNO, ADV_RECINDEX), so
+        ' Main has ADV_FLOW_STAT and is keyed on ADV_FLOW_JOBNO alone, so it holds one row per
+        ' job. Detail has ADV_RECINDEX instead and is keyed on (ADV_FLOW_JOBNO, ADV_RECINDEX), so
         ' one job can hold several rows.
         Dim objSb As New Text.StringBuilder
         ' Any other ADV_INT_DBTYPE matches no case, and an empty string is returned.
@@ -110,7 +110,7 @@ Public Class clsAdvTableCreate
             Case AdvCommonDefine.enumDBType.SQLServer, AdvCommonDefine.enumDBType.PostgreSQL
                 objSb.AppendLine(String.Format("CREATE TABLE {0} (", vstrTableName))
                 objSb.AppendLine(mstrJobNum & " int NOT NULL, ")
-                If enumDBTableType = FENDADEX.EV.AF.Form.Function.clsDefinition.enumDBTableType.Agenda Then
+                If enumDBTableType = FENDADEX.EV.AF.Mobile.Form.Function.clsDefinition.enumDBTableType.Main Then
                     objSb.AppendLine(mstrState & " int NOT NULL, ")
                     ' The constraint is named after the table, so table F_ORDER gives
                     ' F_ORDER_INDEX.
@@ -124,7 +124,7 @@ Public Class clsAdvTableCreate
             Case AdvCommonDefine.enumDBType.Oracle
                 objSb.AppendLine(String.Format("CREATE TABLE {0} (", vstrTableName))
                 objSb.AppendLine(mstrJobNum & " int NOT NULL, ")
-                If enumDBTableType = FENDADEX.EV.AF.Form.Function.clsDefinition.enumDBTableType.Agenda Then
+                If enumDBTableType = FENDADEX.EV.AF.Mobile.Form.Function.clsDefinition.enumDBTableType.Main Then
                     objSb.AppendLine(mstrState & " int NOT NULL); ")
                     objSb.AppendLine(String.Format("ALTER TABLE {0} ADD ", vstrTableName))
                     objSb.AppendLine("PRIMARY KEY(ADV_FLOW_JOBNO);")

@@ -33,6 +33,7 @@ Partial Public Class clsDefinition
     ''' </summary>
     Public Enum enumBlockType
         DummyBlock = 5
+        LineBlock = 1
         LabelBlock = 2
         DetailBlock = 3
         MultiLineBlock = 4

@@ -608,7 +608,7 @@ Public Class clsMethod
                                             Case enumControlType.CalcControl, enumControlType.RouteControl, enumControlType.DetailCalc, enumControlType.DetailSum
                                             Case enumControlType.TextBoxControl
                                                 Dim MCalcTarget2 As clsCtrlTextBox = CType(MobjCalcTarget.pobjCtrl, clsCtrlTextBox)
-                                                If MCalcTarget2.pshtGenre <> enumGenreType.Numeral Then
+                                                If MCalcTarget2.pshtGenre <> enumTextBoxType.Number Then
                                                     rstrText.AppendLine(String.Format("計算コントロール{0}に設定された計算式が変更されています", MCtrlCalc.pstrTitle))
                                                 End If
 
@@ -638,7 +638,7 @@ Public Class clsMethod
                                 Case enumControlType.CalcControl, enumControlType.RouteControl, enumControlType.DetailCalc, enumControlType.DetailSum
                                 Case enumControlType.TextBoxControl
                                     Dim MCalcTarget2 As clsCtrlTextBox = CType(MobjCalcTarget.pobjCtrl, clsCtrlTextBox)
-                                    If MCalcTarget2.pshtGenre <> enumGenreType.Numeral Then
+                                    If MCalcTarget2.pshtGenre <> enumTextBoxType.Number Then
                                         rstrText.AppendLine(String.Format("合計{0}に設定された列が変更されています", MCtrlCalc.pstrTitle))
                                     End If
                             End Select
@@ -688,7 +688,7 @@ Public Class clsMethod
                                         Case enumControlType.CalcControl, enumControlType.RouteControl, enumControlType.DetailCalc, enumControlType.DetailSum
                                         Case enumControlType.TextBoxControl
                                             Dim MCalcTarget2 As clsCtrlTextBox = CType(MobjCalcTarget.pobjCtrl, clsCtrlTextBox)
-                                            If MCalcTarget2.pshtGenre <> enumGenreType.Numeral Then
+                                            If MCalcTarget2.pshtGenre <> enumTextBoxType.Number Then
                                                 rstrText.AppendLine(String.Format("小計{0}に設定された計算式が変更されています", MCtrlDetailCalc.pstrTitle))
                                             End If
                                     End Select
@@ -736,7 +736,7 @@ Public Class clsMethod
                             Case enumControlType.CalcControl, enumControlType.RouteControl, enumControlType.DetailCalc, enumControlType.DetailSum
                             Case enumControlType.TextBoxControl
                                 Dim MCalcTarget2 As clsCtrlTextBox = CType(MobjCalcTarget.pobjCtrl, clsCtrlTextBox)
-                                If MCalcTarget2.pshtGenre <> enumGenreType.Numeral Then
+                                If MCalcTarget2.pshtGenre <> enumTextBoxType.Number Then
                                     rstrText.AppendLine(String.Format("合計{0}に設定された列が変更されています", MCtrlDetailTally.pstrTitle))
                                 End If
                         End Select
@@ -777,7 +777,7 @@ Public Class clsMethod
 
                     ' The query above keeps only text boxes, so these casts cannot fail. The
                     ' station must be String genre, ZenKaku and IME on; all three are required.
-                    If ctrl.Where(Function(chkCtrl As clsControl) CType(chkCtrl.pobjCtrl, clsCtrlTextBox).pshtGenre = enumGenreType.String _
+                    If ctrl.Where(Function(chkCtrl As clsControl) CType(chkCtrl.pobjCtrl, clsCtrlTextBox).pshtGenre = enumTextBoxType.Character _
                         And CType(chkCtrl.pobjCtrl, clsCtrlTextBox).pshtCharKind = enumCharKindType.ZenKaku _
                         And CType(chkCtrl.pobjCtrl, clsCtrlTextBox).pblnIME = True).Any = False Then
 
@@ -798,7 +798,7 @@ Public Class clsMethod
                     Dim ctrl = From chkCtrl In aobjControl
                                Where chkCtrl.pstrCtrlKeyID = MCtrlRouteFinder.pstrTargetBack _
                                And chkCtrl.pshtType = enumControlType.TextBoxControl
-                    If ctrl.Where(Function(chkCtrl As clsControl) CType(chkCtrl.pobjCtrl, clsCtrlTextBox).pshtGenre = enumGenreType.String _
+                    If ctrl.Where(Function(chkCtrl As clsControl) CType(chkCtrl.pobjCtrl, clsCtrlTextBox).pshtGenre = enumTextBoxType.Character _
                         And CType(chkCtrl.pobjCtrl, clsCtrlTextBox).pshtCharKind = enumCharKindType.ZenKaku _
                         And CType(chkCtrl.pobjCtrl, clsCtrlTextBox).pblnIME = True).Any = False Then
 
@@ -1577,7 +1577,7 @@ Public Class clsMethod
             MCtrlTextBox = CType(MobjCtrl.pobjCtrl, clsCtrlTextBox)
             ' IME is not checked here, while mCheckRouteFinderCtrlIDExist also requires it, so a
             ' listed title can still fail that check.
-            If MCtrlTextBox.pshtGenre = enumGenreType.String _
+            If MCtrlTextBox.pshtGenre = enumTextBoxType.Character _
             AndAlso MCtrlTextBox.pshtCharKind = enumCharKindType.ZenKaku Then
                 mArrayAdd(strName, MCtrlTextBox.pstrTitle)
             End If
@@ -1709,7 +1709,7 @@ Public Class clsMethod
         ' nothing qualifies.
         For Each objCtrlLoopVar As clsControl In objCtrl
             If objCtrlLoopVar.pshtType = enumControlType.TextBoxControl Then
-                If CType(objCtrlLoopVar.pobjCtrl, clsCtrlTextBox).pshtGenre = enumGenreType.Numeral Then
+                If CType(objCtrlLoopVar.pobjCtrl, clsCtrlTextBox).pshtGenre = enumTextBoxType.Number Then
                     mArrayAdd(astr, objCtrlLoopVar.pobjCtrl.pstrTitle)
                     mArrayAdd(astrID, objCtrlLoopVar.pstrCtrlKeyID)
                 End If
@@ -1809,7 +1809,7 @@ Public Class clsMethod
             If MobjCtrl.pshtType = enumControlType.TextBoxControl Then
                 MCtrlTextBox = CType(MobjCtrl.pobjCtrl, clsCtrlTextBox)
                 ' Text boxes count only when Numeral. Returns Nothing when no control qualifies.
-                If MCtrlTextBox.pshtGenre = enumGenreType.Numeral Then
+                If MCtrlTextBox.pshtGenre = enumTextBoxType.Number Then
                     mArrayAdd(strName, MobjCtrl.pobjCtrl.pstrTitle)
                 End If
             Else

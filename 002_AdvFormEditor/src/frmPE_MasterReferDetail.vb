@@ -106,7 +106,7 @@ Public Class frmPE_MasterReferDetail
     ''' </summary>
     Private ReadOnly Property mstrConnectString() As String
         Get
-            Return FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.mGetConnectStringAuth(CType(IIf(Me.rdoSQL.Checked, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumDBType.SqlServer, IIf(Me.rdoDB2.Checked, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumDBType.Db2, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumDBType.Oracle)), FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumDBType), Me.txtDBName.Text, Me.txtUserName.Text, Me.txtPassword.Text, Me.txtDataBase.Text, CType(IIf(Me.rdoAuthWindows.Checked, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.Windows, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.SQL), FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType))
+            Return FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.mGetConnectStringAuth(CType(IIf(Me.rdoSQL.Checked, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumDBType.SqlServer, IIf(Me.rdoDB2.Checked, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumDBType.Db2, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumDBType.Oracle)), FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumDBType), Me.txtDBName.Text, Me.txtUserName.Text, Me.txtPassword.Text, Me.txtDataBase.Text, CType(IIf(Me.rdoAuthWindows.Checked, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.AuthWindows, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.AuthSQL), FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType))
         End Get
     End Property
 
@@ -176,11 +176,11 @@ Public Class frmPE_MasterReferDetail
             End Select
 
             Select Case Me._pobjFrmMaster.penumRefDBAuthType
-                Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.Windows
+                Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.AuthWindows
                     rdoAuthWindows.Checked = True
                     txtUserName.Enabled = False
                     txtPassword.Enabled = False
-                Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.SQL
+                Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.AuthSQL
                     rdoAuthSQL.Checked = True
                     txtUserName.Enabled = True
                     txtPassword.Enabled = True
@@ -254,7 +254,7 @@ Public Class frmPE_MasterReferDetail
                 If aobjItem.Count > 1 Then
                     'キーの場合
                     Dim Query2 = From clsItem2 As FENDADEX.EV.AF.Form.Master.clsAdvFrmMasterItem In aobjItem _
-                                Where clsItem2.penumType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemType.DSP
+                                Where clsItem2.penumType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemType.Display
                     clsItem = Query.ToArray(0)
                     ' Setting a combo's text can raise its SelectedIndexChanged handler, which
                     ' resets this row through displayRowSetting. The cell writes below come after
@@ -272,7 +272,7 @@ Public Class frmPE_MasterReferDetail
                             Me.cmbKeyColumn.Text = aobjItem(0).pstrColumnName
                             Me.txtKeyColumnTitle.Text = aobjItem(0).pstrItemName
                             row.Cells(frmPE_MasterReferDetail.enumDisplayName.Type.ToString).Value = ADV_EDIT_MASTERREFER_KEY
-                        Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemType.DSP
+                        Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemType.Display
                             Me.cmbDspColumn.Text = aobjItem(0).pstrColumnName
                             Me.txtDspColumnTitle.Text = aobjItem(0).pstrItemName
                             row.Cells(frmPE_MasterReferDetail.enumDisplayName.Type.ToString).Value = ADV_EDIT_MASTERREFER_DISPLAY
@@ -310,32 +310,32 @@ Public Class frmPE_MasterReferDetail
 
                 Dim clsItem As FENDADEX.EV.AF.Form.Master.clsAdvFrmMasterSearch = aobjItem(0)
                 ' CHAR shows as 文字型 and DATE as 日付型. Any other search type shows as 数値型.
-                row.Cells(frmPE_MasterReferDetail.enumSearchName.DataType.ToString).Value = IIf(clsItem.penumSearchType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchType.CHAR, ADV_EDIT_MASTERREFER_SEARCH_CHAR, IIf(clsItem.penumSearchType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchType.DATE, ADV_EDIT_MASTERREFER_SEARCH_DATE, ADV_EDIT_MASTERREFER_SEARCH_NUMBER))
+                row.Cells(frmPE_MasterReferDetail.enumSearchName.DataType.ToString).Value = IIf(clsItem.penumSearchType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchType.CharType, ADV_EDIT_MASTERREFER_SEARCH_CHAR, IIf(clsItem.penumSearchType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchType.DateType, ADV_EDIT_MASTERREFER_SEARCH_DATE, ADV_EDIT_MASTERREFER_SEARCH_NUMBER))
                 row.Cells(frmPE_MasterReferDetail.enumSearchName.ItemName.ToString).Value = clsItem.pstrSearchItemName
                 ' A value matching none of the cases leaves the cell as mInsertDataGridViewSearch
                 ' set it.
                 Select Case clsItem.penumSearchOptionLayout
-                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.NONE
+                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.NotOption
                         row.Cells(frmPE_MasterReferDetail.enumSearchName.OptionLayout.ToString).Value = frmPE_MasterReferDetail.WFS_STR_NOT_SEL
-                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.RANGE
+                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.RangeOption
                         row.Cells(frmPE_MasterReferDetail.enumSearchName.OptionLayout.ToString).Value = ADV_EDIT_MASTERREFER_SEARCH_RANGE
-                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.VAGUE
+                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.VagueOption
                         row.Cells(frmPE_MasterReferDetail.enumSearchName.OptionLayout.ToString).Value = ADV_EDIT_MASTERREFER_SEARCH_VAGUE
-                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.Date_NONE
+                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.StringDateNotOption
                         row.Cells(frmPE_MasterReferDetail.enumSearchName.OptionLayout.ToString).Value = ADV_EDIT_MASTERREFER_SEARCH_DATE_NONE
-                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.Date_RANGE
+                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.StringDateRangeOption
                         row.Cells(frmPE_MasterReferDetail.enumSearchName.OptionLayout.ToString).Value = ADV_EDIT_MASTERREFER_SEARCH_DATE_RANGE
                 End Select
                 Select Case clsItem.penumSearchOption
-                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.NONE
+                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.NotOption
                         row.Cells(frmPE_MasterReferDetail.enumSearchName.OptionSelect.ToString).Value = frmPE_MasterReferDetail.WFS_STR_NOT_SEL
-                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.RANGE
+                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.RangeOption
                         row.Cells(frmPE_MasterReferDetail.enumSearchName.OptionSelect.ToString).Value = ADV_EDIT_MASTERREFER_SEARCH_RANGE
-                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.VAGUE
+                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.VagueOption
                         row.Cells(frmPE_MasterReferDetail.enumSearchName.OptionSelect.ToString).Value = ADV_EDIT_MASTERREFER_SEARCH_VAGUE
-                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.Date_NONE
+                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.StringDateNotOption
                         row.Cells(frmPE_MasterReferDetail.enumSearchName.OptionSelect.ToString).Value = ADV_EDIT_MASTERREFER_SEARCH_DATE_NONE
-                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.Date_RANGE
+                    Case FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.StringDateRangeOption
                         row.Cells(frmPE_MasterReferDetail.enumSearchName.OptionSelect.ToString).Value = ADV_EDIT_MASTERREFER_SEARCH_DATE_RANGE
                 End Select
 
@@ -365,11 +365,11 @@ Public Class frmPE_MasterReferDetail
             keyColumn = CStr(aobjKeyItem(0).pstrColumnName)
         End If
 
-        Dim objMasterDetail As New FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster(aobjMasterItem, aobjMasterSearch, False, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchCondition.AND_CONDITION _
+        Dim objMasterDetail As New FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster(aobjMasterItem, aobjMasterSearch, False, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchCondition.SearchAnd _
              , CType(IIf(rdoTypeTable.Checked, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumTableViewType.TABLE, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumTableViewType.VIEW), FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumTableViewType), Me.cmbTableName.Text _
              , CType(IIf(Me.rdoSQL.Checked, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumDBType.SqlServer, IIf(Me.rdoDB2.Checked, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumDBType.Db2, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumDBType.Oracle)), FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumDBType), Me.txtDBName.Text, Me.txtUserName.Text, Me.txtPassword.Text, Me.txtDataBase.Text _
              , keyColumn, True _
-             , clsAdvMasterTableSchema.mGetSchemaByTableName(Me.mobjTableSchema, Me.cmbTableName.Text), CType(IIf(rdoAuthWindows.Checked, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.Windows, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.SQL), FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType))
+             , clsAdvMasterTableSchema.mGetSchemaByTableName(Me.mobjTableSchema, Me.cmbTableName.Text), CType(IIf(rdoAuthWindows.Checked, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.AuthWindows, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.AuthSQL), FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType))
 
         Return objMasterDetail
     End Function
@@ -392,7 +392,7 @@ Public Class frmPE_MasterReferDetail
             'キーの場合は、2件登録する
 
             ReDim Preserve objItem(intIdx)
-            Dim enumDsp As FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemDisplayType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemDisplayType.Common
+            Dim enumDsp As FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemDisplayType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemDisplayType.None
             Select Case vobjRow.Cells(frmPE_MasterReferDetail.enumDisplayName.Type.ToString).Value
                 Case ADV_EDIT_MASTERREFER_KEY
                     ' Visible and Nowrap are indexed by the enum's numeric value, not its name.
@@ -407,7 +407,7 @@ Public Class frmPE_MasterReferDetail
 
                 Case ADV_EDIT_MASTERREFER_DISPLAY
                     objItem(intIdx) = New FENDADEX.EV.AF.Form.Master.clsAdvFrmMasterItem( _
-                       FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemType.DSP, CStr(vobjRow.Cells(frmPE_MasterReferDetail.enumDisplayName.ItemName.ToString).Value) _
+                       FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemType.Display, CStr(vobjRow.Cells(frmPE_MasterReferDetail.enumDisplayName.ItemName.ToString).Value) _
                        , CStr(vobjRow.Cells(frmPE_MasterReferDetail.enumDisplayName.Size.ToString).Value), IIf(vobjRow.Cells(frmPE_MasterReferDetail.enumDisplayName.Visible).Value = ADV_EDIT_MASTERREFER_YES, True, False) _
                        , IIf(vobjRow.Cells(frmPE_MasterReferDetail.enumDisplayName.Nowrap).Value = ADV_EDIT_MASTERREFER_YES, True, False) _
                        , CStr(vobjRow.Cells(frmPE_MasterReferDetail.enumDisplayName.ColumnName.ToString).Value), Nothing, enumDsp,
@@ -430,7 +430,7 @@ Public Class frmPE_MasterReferDetail
                     ReDim Preserve objItem(intIdx)
 
                     objItem(intIdx) = New FENDADEX.EV.AF.Form.Master.clsAdvFrmMasterItem( _
-                   FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemType.DSP, CStr(vobjRow.Cells(frmPE_MasterReferDetail.enumDisplayName.ItemName.ToString).Value) _
+                   FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemType.Display, CStr(vobjRow.Cells(frmPE_MasterReferDetail.enumDisplayName.ItemName.ToString).Value) _
                     , CStr(vobjRow.Cells(frmPE_MasterReferDetail.enumDisplayName.Size.ToString).Value), IIf(vobjRow.Cells(frmPE_MasterReferDetail.enumDisplayName.Visible).Value = ADV_EDIT_MASTERREFER_YES, True, False) _
                     , IIf(vobjRow.Cells(frmPE_MasterReferDetail.enumDisplayName.Nowrap).Value = ADV_EDIT_MASTERREFER_YES, True, False) _
                     , CStr(vobjRow.Cells(frmPE_MasterReferDetail.enumDisplayName.ColumnName.ToString).Value), Nothing, enumDsp,
@@ -478,34 +478,34 @@ Public Class frmPE_MasterReferDetail
 
                 Select Case vobjRow.Cells(frmPE_MasterReferDetail.enumSearchName.OptionSelect.ToString).Value
                     Case WFS_STR_NOT_SEL
-                        objSearchOp2 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.NONE
+                        objSearchOp2 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.NotOption
                     Case ADV_EDIT_MASTERREFER_SEARCH_RANGE
-                        objSearchOp2 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.RANGE
+                        objSearchOp2 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.RangeOption
                     Case ADV_EDIT_MASTERREFER_SEARCH_VAGUE
-                        objSearchOp2 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.VAGUE
+                        objSearchOp2 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.VagueOption
                     Case ADV_EDIT_MASTERREFER_SEARCH_DATE_NONE
-                        objSearchOp2 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.Date_NONE
+                        objSearchOp2 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.StringDateNotOption
                     Case ADV_EDIT_MASTERREFER_SEARCH_DATE_RANGE
-                        objSearchOp2 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.Date_RANGE
+                        objSearchOp2 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.StringDateRangeOption
                 End Select
                 Select Case vobjRow.Cells(frmPE_MasterReferDetail.enumSearchName.OptionLayout.ToString).Value
                     Case WFS_STR_NOT_SEL
-                        objSearchOp1 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.NONE
+                        objSearchOp1 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.NotOption
                     Case ADV_EDIT_MASTERREFER_SEARCH_RANGE
-                        objSearchOp1 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.RANGE
+                        objSearchOp1 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.RangeOption
                     Case ADV_EDIT_MASTERREFER_SEARCH_VAGUE
-                        objSearchOp1 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.VAGUE
+                        objSearchOp1 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.VagueOption
                     Case ADV_EDIT_MASTERREFER_SEARCH_DATE_NONE
-                        objSearchOp1 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.Date_NONE
+                        objSearchOp1 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.StringDateNotOption
                     Case ADV_EDIT_MASTERREFER_SEARCH_DATE_RANGE
-                        objSearchOp1 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.Date_RANGE
+                        objSearchOp1 = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchOption.StringDateRangeOption
                 End Select
 
                 ' The constructor takes the initial-condition option (objSearchOp2) before the
                 ' layout option (objSearchOp1). Keep this order if either is changed.
                 objMasterSearch(intIdx) = New FENDADEX.EV.AF.Form.Master.clsAdvFrmMasterSearch _
                    (CStr(vobjRow.Cells(frmPE_MasterReferDetail.enumSearchName.ItemName.ToString).Value) _
-                    , CType(IIf(vobjRow.Cells(frmPE_MasterReferDetail.enumSearchName.DataType.ToString).Value = ADV_EDIT_MASTERREFER_SEARCH_CHAR, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchType.CHAR, IIf(vobjRow.Cells(frmPE_MasterReferDetail.enumSearchName.DataType.ToString).Value = ADV_EDIT_MASTERREFER_SEARCH_DATE, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchType.DATE, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchType.NUMBER)), FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchType), objSearchOp2, objSearchOp1 _
+                    , CType(IIf(vobjRow.Cells(frmPE_MasterReferDetail.enumSearchName.DataType.ToString).Value = ADV_EDIT_MASTERREFER_SEARCH_CHAR, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchType.CharType, IIf(vobjRow.Cells(frmPE_MasterReferDetail.enumSearchName.DataType.ToString).Value = ADV_EDIT_MASTERREFER_SEARCH_DATE, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchType.DateType, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchType.NumberType)), FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterSearchType), objSearchOp2, objSearchOp1 _
                     , True, CStr(vobjRow.Cells(frmPE_MasterReferDetail.enumSearchName.ColumnName.ToString).Value), CStr(vobjRow.Cells(frmPE_MasterReferDetail.enumSearchName.Value1.ToString).Value), CStr(vobjRow.Cells(frmPE_MasterReferDetail.enumSearchName.Value2.ToString).Value))
 
                 intIdx += 1

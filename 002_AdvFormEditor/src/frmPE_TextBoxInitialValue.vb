@@ -31,15 +31,15 @@ Public Class frmPE_TextBoxInitialValue
     ''' </summary>
     Public Shared Function mGetApplyInitialDisplay(ByVal venumApplyInitialType As FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType) As String
         Select Case venumApplyInitialType
-            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.ApplycantNumber
+            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserNo
                 Return ADV_EDIT_INITIALVALUE_APPLICNT_NUMBER
-            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.ApplykantName
+            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserName
                 Return ADV_EDIT_INITIALVALUE_APPLICNT_NAME
-            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.SectionNumber
+            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.SectionNo
                 Return ADV_EDIT_INITIALVALUE_APPLICNT_SECTION_NUMBER
             Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.SectionName
                 Return ADV_EDIT_INITIALVALUE_APPLICNT_SECTION_NAME
-            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.LoginName
+            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.LogonName
                 Return ADV_EDIT_INITIALVALUE_APPLICNT_LOGINNAME
             Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.MailAddress
                 Return ADV_EDIT_INITIALVALUE_APPLICNT_MAILADDORESS
@@ -144,13 +144,13 @@ Public Class frmPE_TextBoxInitialValue
 
         ' A type with no case here leaves the first item selected.
         Select Case pobjInitialValue.penumApplyInitialType
-            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.ApplycantNumber
+            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserNo
                 ' Assigning Text selects the item and fires SelectedIndexChanged, which enables
                 ' the department-change group for the two department types.
                 Me.cmbApplyType.Text = ADV_EDIT_INITIALVALUE_APPLICNT_NUMBER                              '申請者番号
-            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.ApplykantName
+            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserName
                 Me.cmbApplyType.Text = ADV_EDIT_INITIALVALUE_APPLICNT_NAME                              '申請者名
-            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.LoginName
+            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.LogonName
                 Me.cmbApplyType.Text = ADV_EDIT_INITIALVALUE_APPLICNT_LOGINNAME                             '申請者ログオン名
             Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.MailAddress
                 Me.cmbApplyType.Text = ADV_EDIT_INITIALVALUE_APPLICNT_MAILADDORESS                          '申請者メールアドレス
@@ -166,23 +166,23 @@ Public Class frmPE_TextBoxInitialValue
                 Me.cmbApplyType.Text = ADV_EDIT_INITIALVALUE_APPLICNT_USERCUSTOM4                             '申請者ユーザーカスタム属性4
             Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserCustom5
                 Me.cmbApplyType.Text = ADV_EDIT_INITIALVALUE_APPLICNT_USERCUSTOM5                             '申請者ユーザーカスタム属性5
-            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.SectionNumber
+            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.SectionNo
                 Me.cmbApplyType.Text = ADV_EDIT_INITIALVALUE_APPLICNT_SECTION_NUMBER                        '申請者部署コード
             Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.SectionName
                 Me.cmbApplyType.Text = ADV_EDIT_INITIALVALUE_APPLICNT_SECTION_NAME                        '申請者部署名称
         End Select
 
         Select Case pobjInitialValue.penumApplyAgentType
-            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyAgentType.Applycant
+            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyAgentType.Applicant
                 Me.rdoApplyApplicnt.Checked = True                        '本来の申請者の情報を表示
-            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyAgentType.AgentUser
+            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyAgentType.Agent
                 Me.rdoApplyAgentUser.Checked = True                       '代理申請者の情報を表示
         End Select
 
         Select Case pobjInitialValue.penumApplySectionChange
-            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplySectionChange.OriginalSection
+            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplySectionChange.Original
                 Me.rdoApplyOriginalSection.Checked = True                  '本来の部署情報を表示
-            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplySectionChange.AnotherSection
+            Case FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplySectionChange.Another
                 Me.rdoApplyAnotherSection.Checked = True                   '変更された部署情報を表示
         End Select
 
@@ -222,11 +222,11 @@ Public Class frmPE_TextBoxInitialValue
         ' Text that matches no constant leaves penumApplyInitialType at the new object's default.
         Select Case cmbApplyType.Text
             Case ADV_EDIT_INITIALVALUE_APPLICNT_NUMBER                              '申請者番号
-                pobjInitialValue.penumApplyInitialType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.ApplycantNumber
+                pobjInitialValue.penumApplyInitialType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserNo
             Case ADV_EDIT_INITIALVALUE_APPLICNT_NAME                              '申請者名
-                pobjInitialValue.penumApplyInitialType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.ApplykantName
+                pobjInitialValue.penumApplyInitialType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserName
             Case ADV_EDIT_INITIALVALUE_APPLICNT_LOGINNAME                              '申請者ログオン名
-                pobjInitialValue.penumApplyInitialType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.LoginName
+                pobjInitialValue.penumApplyInitialType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.LogonName
             Case ADV_EDIT_INITIALVALUE_APPLICNT_MAILADDORESS                              '申請者メールアドレス
                 pobjInitialValue.penumApplyInitialType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.MailAddress
             Case ADV_EDIT_INITIALVALUE_APPLICNT_APPOINTMENTNAME                              '申請者役職名
@@ -242,23 +242,23 @@ Public Class frmPE_TextBoxInitialValue
             Case ADV_EDIT_INITIALVALUE_APPLICNT_USERCUSTOM5                              '申請者ユーザーカスタム属性5
                 pobjInitialValue.penumApplyInitialType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserCustom5
             Case ADV_EDIT_INITIALVALUE_APPLICNT_SECTION_NUMBER                              '申請者部署コード
-                pobjInitialValue.penumApplyInitialType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.SectionNumber
+                pobjInitialValue.penumApplyInitialType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.SectionNo
             Case ADV_EDIT_INITIALVALUE_APPLICNT_SECTION_NAME                              '申請者部署名称
                 pobjInitialValue.penumApplyInitialType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.SectionName
         End Select
 
         If rdoApplyApplicnt.Checked Then
-            pobjInitialValue.penumApplyAgentType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyAgentType.Applycant
+            pobjInitialValue.penumApplyAgentType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyAgentType.Applicant
         ElseIf rdoApplyAgentUser.Checked Then
-            pobjInitialValue.penumApplyAgentType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyAgentType.AgentUser
+            pobjInitialValue.penumApplyAgentType = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyAgentType.Agent
         End If
 
         ' Saved even while grpApplyAnotherSection is disabled, so non-department types still carry
         ' whichever department option was last checked.
         If rdoApplyOriginalSection.Checked Then
-            pobjInitialValue.penumApplySectionChange = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplySectionChange.OriginalSection
+            pobjInitialValue.penumApplySectionChange = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplySectionChange.Original
         ElseIf rdoApplyAnotherSection.Checked Then
-            pobjInitialValue.penumApplySectionChange = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplySectionChange.AnotherSection
+            pobjInitialValue.penumApplySectionChange = FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplySectionChange.Another
         End If
 
     End Sub

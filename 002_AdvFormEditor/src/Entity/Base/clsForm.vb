@@ -217,7 +217,7 @@ Public Class clsForm
             For Each objBlock As AdvFormEditor.Entity.Block.clsBlockCtrl In Me.pobjBlock
                 If Not objBlock Is Nothing Then
                     Select Case objBlock.penumBlockType
-                        Case Common.clsDefinition.enumBlockType.DetailBlock, Common.clsDefinition.enumBlockType.MultiLineBlock
+                        Case clsDefinition.enumBlockType.DetailBlock, clsDefinition.enumBlockType.MultiLineBlock
                             Dim paobjCtrls As AdvFormEditor.Entity.Control.clsControl() = objBlock.GetControls()
 
                             If paobjCtrls IsNot Nothing Then

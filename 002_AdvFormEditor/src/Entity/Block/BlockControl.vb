@@ -81,7 +81,7 @@ Namespace Entity.Block
                             strHTMLCD.AppendLine(vstrTab & "		" & "&nbsp;")
                         Else
                             For intEndCol = 2 To UBound(objControls)
-                                strHTMLCD.Append(objControls(intEndCol).GetHTMLLayoutBlock(vstrTab & "		", vblnPreview, clsDefinition.enumBlockType.DetailBlock, intRow))
+                                strHTMLCD.Append(objControls(intEndCol).GetHTMLLayoutControl(vstrTab & "		", vblnPreview, clsDefinition.enumBlockType.DetailBlock, intRow))
                             Next
                         End If
                     Next
@@ -97,7 +97,7 @@ Namespace Entity.Block
                                             String.Format("<div class=""{0}"" >{1}：</div>", _
                                                           "label_input", _
                                                           CType(_pobjDetailTally.pobjCtrl, clsCtrlDetailTally).pstrSumTitle))
-                    strHTMLCD.AppendLine(_pobjDetailTally.GetHTMLLayoutBlock(vstrTab, vblnPreview, clsDefinition.enumBlockType.DetailBlock, Nothing))
+                    strHTMLCD.AppendLine(_pobjDetailTally.GetHTMLLayoutControl(vstrTab, vblnPreview, clsDefinition.enumBlockType.DetailBlock, Nothing))
                 End If
 
                 Return strHTMLCD.ToString
@@ -150,6 +150,9 @@ Namespace Entity.Block
 
 
 #Region "プロパティ"
+        Private _pstrID As String
+        Private _pstrTitle As String
+        Private _pintLineCount As Integer
         ''' <summary>
         ''' ブロックID
         ''' </summary>
@@ -233,7 +236,7 @@ Namespace Entity.Block
         Public Sub mDetailTallyNew()
 
             If _pobjDetailTally Is Nothing Then
-                _pobjDetailTally = New clsControl(enumControl.control_DetailTally, "")
+                _pobjDetailTally = New clsControl(enumControlType.DetailSum, "")
             End If
         End Sub
 
@@ -698,6 +701,12 @@ Namespace Entity.Block
 #End Region
 
 #Region "プロパティ"
+        Private _pstrID As String
+        Private _pstrTitle As String
+        Private _pstrText As String
+        Private _pstrURL As String
+        Private _pblnStyleSet As Boolean
+        Private _pobjLabelStyle As clsStyleBlockLabel
         Public Property pstrID() As String
             Get
                 pstrID = _pstrID
@@ -785,7 +794,7 @@ Namespace Entity.Block
                     If objLine Is Nothing OrElse objLine.penumLineType <> clsDefinition.enumLineType.MultiLine Then
                         Continue For
                     End If
-                    strHTMLCD.Append(DirectCast(objLine, clsMultiLineCtrl).GetHTMLLayoutBlock(vstrTab & vbTab, vblnPreview))
+                    strHTMLCD.Append(DirectCast(objLine, clsMultiLineCtrl).GetHTMLLayoutLine(vstrTab & vbTab, vblnPreview))
                 Next
 
                 Return strHTMLCD.ToString
@@ -834,6 +843,10 @@ Namespace Entity.Block
 #End Region
 
 #Region "プロパティ"
+        Private _pshtSize As Short
+        Private _pshtTitleSize() As Short
+        Private _pshtInputSize() As Short
+        Private _pblnFullBrowser As Boolean
         ''' <summary>
         ''' 幅
         ''' </summary>
@@ -938,6 +951,13 @@ Namespace Entity.Block
         ''' <remarks></remarks>
         Sub New()
             MyBase.New()
+        End Sub
+        ''' <summary>
+        ''' 明細ブロック クラスコンストラクタ（各行１項目、幅指定なし）
+        ''' </summary>
+        ''' <param name="vshtLine">行</param>
+        Sub New(ByVal vshtLine As Short)
+            Me.New(vshtLine, 1, 0)
         End Sub
         ''' <summary>
         ''' 明細ブロック クラスコンストラクタ
@@ -1093,6 +1113,8 @@ Namespace Entity.Block
 #End Region
 
 #Region "プロパティ"
+        Private _pstrID As String
+        Private _pstrTitle As String
 
         ''' <summary>
         ''' ブロックに対するコントロールのID

@@ -12,7 +12,7 @@ Namespace Entity.Block
         ''' This array backs both pobjColumn and pobjLine. Both always return the same instance, so
         ''' a set through one is seen by the other.
         ''' </summary>
-        Private _pobjLine() As AdvFormEditor.Entity.Line.clsLineCtrlBase
+        Protected _pobjLine() As AdvFormEditor.Entity.Line.clsLineCtrlBase
         ''' <summary>
         ''' This field backs both pstrXMLSaveTableName and pstrTableName. Only pstrXMLSaveTableName
         ''' is written to XML.

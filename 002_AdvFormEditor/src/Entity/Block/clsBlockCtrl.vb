@@ -45,6 +45,18 @@ Namespace Entity.Block
                 _pstrName = value
             End Set
         End Property
+        ''' <summary>ブロックタイトル（ブロック名）</summary>
+        Default Public ReadOnly Property pstrBlockTitle(ByVal vobjForm As clsForm) As String
+            Get
+                Return pstrName(vobjForm)
+            End Get
+        End Property
+        ''' <summary>明細ブロックの行見出し（ブロック名）</summary>
+        <XmlIgnore()> Public ReadOnly Property DetailBlockHeadID As String
+            Get
+                Return pstrName
+            End Get
+        End Property
         <XmlIgnore()> Public ReadOnly Property penumBlockType As clsDefinition.enumBlockType
             Get
                 ' Types are matched by class name only, so a subclass of these four block classes
@@ -95,12 +107,12 @@ Namespace Entity.Block
                     _pobjBlock = New clsBlockLine(3)
                 Case clsDefinition.enumBlockType.LabelBlock
                     strCtrlName = "ラベル" & pobjAdvForm.pintControlIDCnt.ToString
-                    ' The counter advances until CheckCtrlBlock returns False for the candidate
-                    ' name. For example, with the count at 3 and "ラベル3" already taken but "ラベル4"
+                    ' The counter advances while CheckCtrlBlock returns False (the candidate name
+                    ' is taken by a label block). For example, with the count at 3 and "ラベル3" already taken but "ラベル4"
                     ' free, the label is named "ラベル4".
                     Do While Not blnExit
                         blnRet = CheckCtrlBlock(strCtrlName)
-                        If blnRet Then
+                        If Not blnRet Then
                             pobjAdvForm.pintControlIDCnt = pobjAdvForm.pintControlIDCnt + 1
                             strCtrlName = "ラベル" & pobjAdvForm.pintControlIDCnt.ToString
                         Else

@@ -212,6 +212,7 @@ Namespace Entity.Control
         End Property
         '--------------Add 2011/09/05 PDF出力対応------------------END
 
+        Private _pstrPrefixBack As String
         ''' <summary>
         ''' 後置単ラベル（標準）
         ''' </summary>

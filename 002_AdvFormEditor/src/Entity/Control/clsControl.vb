@@ -696,7 +696,7 @@ Namespace Entity.Control
             ' all controls with an empty table name share one name space. Each control's table
             ' name is resolved here, which walks the block tree for controls whose parent is not
             ' cached yet.
-            vobjTargetControls = pobjAdvForm.GetControls(False).Where(Of clsControl)( _
+            vobjTargetControls = pobjAdvForm.GetControls(False).Where( _
                 Function(p As clsControl) _
                     p.pstrDBTableName() = vstrDBTableName)
 
@@ -706,7 +706,7 @@ Namespace Entity.Control
             If String.IsNullOrEmpty(vstrSubColumnName) = True Then
 
                 'サブカラムが未設定
-                vobjTargetControls = vobjTargetControls.Where(Of clsControl)( _
+                vobjTargetControls = vobjTargetControls.Where( _
                     Function(p As clsControl) _
                         p.pstrDBColumnName() = vstrColumnName _
                         Or p.pstrDBSubColumnName() = vstrColumnName)
@@ -714,7 +714,7 @@ Namespace Entity.Control
             Else
 
                 'サブカラムが存在している時点でマスター参照
-                vobjTargetControls = vobjTargetControls.Where(Of clsControl)( _
+                vobjTargetControls = vobjTargetControls.Where( _
                     Function(p As clsControl) _
                         p.pstrDBColumnName() = vstrColumnName _
                         Or p.pstrDBSubColumnName() = vstrColumnName _

@@ -197,7 +197,7 @@ Partial Public Class clsCtrlMasterRefer
                     ' Nothing. It also needs at least one KeyCodeL item, or ToArray()(0) throws.
                     ' When several items match, the first one wins.
                     Dim objItem As FENDADEX.EV.AF.Form.Master.clsAdvFrmMasterItem = (From x As FENDADEX.EV.AF.Form.Master.clsAdvFrmMasterItem In _pobjMasterReferSetting.paobjMasterItem _
-                                                                                Where x.penumType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemType.KeyCodeL).ToArray()(0)
+                                                                                Where x.penumType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemType.Key).ToArray()(0)
                     Return clsAdvDBColmn.mGetColumnSize(_pobjMasterReferSetting.pstrConnectionString, _pobjMasterReferSetting.pstrTableSchemaName, _pobjMasterReferSetting.pstrTableName, objItem.pstrColumnName)
             End Select
         End Get
@@ -219,7 +219,7 @@ Partial Public Class clsCtrlMasterRefer
                     ' Needs a non-Nothing setting and at least one NameL item. When several items
                     ' match, the first one is used.
                     Dim objItem As FENDADEX.EV.AF.Form.Master.clsAdvFrmMasterItem = (From x As FENDADEX.EV.AF.Form.Master.clsAdvFrmMasterItem In _pobjMasterReferSetting.paobjMasterItem _
-                                                                                Where x.penumType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemType.NameL).ToArray()(0)
+                                                                                Where x.penumType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumMasterItemType.Display).ToArray()(0)
                     Return clsAdvDBColmn.mGetColumnSize(_pobjMasterReferSetting.pstrConnectionString, _pobjMasterReferSetting.pstrTableSchemaName, _pobjMasterReferSetting.pstrTableName, objItem.pstrColumnName)
                 Case Else
                     Return Nothing

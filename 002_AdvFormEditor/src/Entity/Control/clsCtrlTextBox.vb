@@ -247,6 +247,15 @@ Partial Public Class clsCtrlTextBox
     ''' </summary>
     Private _pblnComma As Boolean = False
 
+    Private _pshtGenre As Short
+    Private _pintMaxLength As Integer
+    Private _pshtCharKind As Short
+    Private _pblnIME As Boolean
+    Private _pstrInitial As String
+    Private _pshtDecimal As Short
+    Private _pblnWidth As Boolean
+    Private _pintCtrlWidth As Integer
+
     Private _pobjApplyInitialValue As clsTextBoxInitialValue = Nothing
 #End Region
 

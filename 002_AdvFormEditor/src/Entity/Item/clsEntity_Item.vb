@@ -124,8 +124,8 @@ Namespace Entity.Item
         ''' </summary>
         Public Sub mInit(ByVal vstrLabelName As String)
             ReDim Preserve _pobjControl(1)
-            _pobjControl(0) = New Control.clsControl(ddlControlSelector.HiddenFieldSelect, "")
-            _pobjControl(1) = New Control.clsControl(ddlControlSelector.LabelSelect, vstrLabelName)
+            _pobjControl(0) = New Control.clsControl(enumControlType.DummyControl, "")
+            _pobjControl(1) = New Control.clsControl(enumControlType.LabelControl, vstrLabelName)
             _pstrRight = ""
 
         End Sub
@@ -384,7 +384,7 @@ Namespace Entity.Item
         ''' </summary>
         Sub New()
             ReDim pobjControl(1)
-            pobjControl(ddlControlSelector.HiddenFieldSelect) = New Control.clsControl(ddlControlSelector.HiddenFieldSelect, "")
+            pobjControl(enumControlType.DummyControl) = New Control.clsControl(enumControlType.DummyControl, "")
         End Sub
 
     End Class

@@ -53,7 +53,7 @@ Namespace Entity.Item
                             Return String.Empty
                         End If
 
-                        sbHTML.Append(pobjControl(intChIndex).GetHTMLItem(vstrTab, _
+                        sbHTML.Append(pobjControl(intChIndex).GetHTMLLayoutControl(vstrTab, _
                                                                           vblnPreview, _
                                                                           clsDefinition.enumBlockType.MultiLineBlock, _
                                                                           Nothing))

@@ -57,7 +57,7 @@ Namespace Entity.Line
                         ByVal vshtType As Short)
 
             Me._pshtType = vshtType
-            If vshtType = basAdvEditCommon.enumControlType.FreeComment Then
+            If vshtType = clsDefinition.enumLineType.DetailColumn Then
                 pobjColumn = New clsColumn(vstrName)
             ElseIf vshtType = basAdvEditCommon.enumControlType.DummyControl Then
                 pobjColumn = New clsItemDummy()
@@ -75,6 +75,7 @@ Namespace Entity.Line
     <Xml.Serialization.XmlRoot("clsLineCtrl")> _
     <ComponentModel.TypeConverter(GetType(Logic.FormControl.PropertyDisplayConverter))> _
     Public Class clsLineCtrl
+        Inherits clsLineCtrlBase
 
         Private _pstrName As String
 

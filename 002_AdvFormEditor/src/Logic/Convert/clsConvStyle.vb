@@ -66,7 +66,7 @@ Namespace Logic.Convert
                 ' This is the border shorthand in the order style, colour, width. The parts are
                 ' joined with no checks. In VB a Nothing string joins as empty text, so the
                 ' declaration is still written with that part missing.
-                vobjBuf.Append("	border:" + .pstrBloBorderKind(True) + " " + .pstrBloBorderColor + " " + .pintBorderSize(True) + ";" + ControlChars.CrLf)
+                vobjBuf.Append("	border:" + .pstrBloBorderKind(True) + " " + .pstrBloBorderColor + " " + .pstrBloBorderThickness(True) + ";" + ControlChars.CrLf)
                 vobjBuf.Append("}" + ControlChars.CrLf)
                 vobjBuf.Append("" + ControlChars.CrLf)
                 vobjBuf.Append("/* 必須項目のTD(入力時) */" + ControlChars.CrLf)
@@ -281,7 +281,7 @@ Namespace Logic.Convert
                 vobjBuf.Append("{" + ControlChars.CrLf)
                 ' The print border reads the same values as .LineBlock, so changing the screen
                 ' border also changes printed output.
-                vobjBuf.Append("	border:" + .pstrBloBorderKind(True) + " " + .pstrBloBorderColor + " " + .pintBorderSize(True) + ";" + ControlChars.CrLf)
+                vobjBuf.Append("	border:" + .pstrBloBorderKind(True) + " " + .pstrBloBorderColor + " " + .pstrBloBorderThickness(True) + ";" + ControlChars.CrLf)
                 vobjBuf.Append("}" + ControlChars.CrLf)
                 vobjBuf.Append("" + ControlChars.CrLf)
                 vobjBuf.Append("/* 必須項目のTD(入力時) */" + ControlChars.CrLf)

@@ -145,6 +145,11 @@ Public Class clsAdvFormControl
     End Function
 
     Public Sub AddBlock(ByVal vshtBlockType As Short)
+        AddBlockObj(New clsBlockCtrl(vshtBlockType, 0))
+    End Sub
+
+    ''' <summary>ブロック（新規、または貼り付けるブロック）をフォームの末尾に追加します。</summary>
+    Public Sub AddBlockObj(ByVal vobjBlock As clsBlockCtrl)
 
         Dim pintBlock As Integer
         ' BlockCount yields the current Length, which is the next free index, or 1 when the array
@@ -154,7 +159,7 @@ Public Class clsAdvFormControl
         ' Slot 0 must hold a placeholder block, because SetLayoutBlock walks every entry of
         ' pobjBlock.
         If pobjAdvForm.pobjBlock(0) Is Nothing Then pobjAdvForm.pobjBlock(0) = New clsBlockCtrl(0, 0)
-        pobjAdvForm.pobjBlock(pintBlock) = New clsBlockCtrl(vshtBlockType, 0)
+        pobjAdvForm.pobjBlock(pintBlock) = vobjBlock
         ' Every block kind that adds to the expand count here is subtracted again in DeleteBlock.
         ' Keep the two in step.
         If pobjAdvForm.pobjBlock(pintBlock).penumBlockType = clsDefinition.enumBlockType.LabelBlock Then
@@ -544,7 +549,7 @@ Public Class clsAdvFormControl
         DetailCtrlCount(objColumn, intCtrl)
 
         Select Case objColumn.pshtType
-            Case clsDefinition.enumColumnType.DetailColumn
+            Case clsDefinition.enumLineType.DetailColumn
 
                 ReDim Preserve CType(objColumn.pobjColumn, clsColumn).pobjControl(intCtrl)
                 If objColumn.pobjColumn.pobjControl(intCtrl) Is Nothing Then
@@ -806,13 +811,13 @@ Public Class clsAdvFormControl
     Private Sub DetailCtrlCount(ByVal vobjColumn As clsColumnCtrl, ByRef rintCount As Integer)
 
         Select Case vobjColumn.pshtType
-            Case clsDefinition.enumColumnType.DetailColumn
+            Case clsDefinition.enumLineType.DetailColumn
                 If CType(vobjColumn.pobjColumn, clsColumn).pobjControl Is Nothing Then
                     rintCount = 1
                 Else
                     rintCount = CType(vobjColumn.pobjColumn, clsColumn).pobjControl.Length
                 End If
-            Case clsDefinition.enumColumnType.TotalColumn
+            Case clsDefinition.enumLineType.TotalColumn
         End Select
 
     End Sub

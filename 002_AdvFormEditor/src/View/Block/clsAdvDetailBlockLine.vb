@@ -68,7 +68,7 @@ Namespace View.Block
                 pshtDetailTitleNum = CType(pshtDetailTitleNum + 1, Short)
             Next
 
-            pshtType = basAdvEditCommon.enumAdvBlockType.DetailBlock
+            pshtType = clsDefinition.enumBlockType.DetailBlock
             pshtKind = basAdvEditCommon.enumAdvBlockKind.detailLine
         End Sub
 
@@ -111,7 +111,7 @@ Namespace View.Block
                 CType(pobjCtrl(shtCnt), clsAdvDetailLineCtrl).mInit(CType(pshtX + 2 + 151 * (shtCnt - 1) + 20, Short), CType(pshtY + 2, Short), 150, pshtHeight, 26, vshtLine)
                 pshtDetailTitleNum = CType(pshtDetailTitleNum + 1, Short)
             Next
-            pshtType = basAdvEditCommon.enumAdvBlockType.DetailBlock
+            pshtType = clsDefinition.enumBlockType.DetailBlock
             pshtKind = basAdvEditCommon.enumAdvBlockKind.detailLine
 
             '-------------------------------------------------------------------------------
