@@ -233,7 +233,7 @@ Public Class clsAdvFormatNumeric
             End If
 
             '桁数チェック(入力値をチェック)
-            objResult.AppendLine(vstrTab & String.Format("if (mLenB(mGetFigureString(frmFormData.{0}.value), 46, true) > {1} )", vastrCtrlName(0), Me.pintMaxLength))
+            objResult.AppendLine(vstrTab & String.Format("if (mLenB(mGetFigureString(frmFormData.{0}.value, 46, true)) > {1} )", vastrCtrlName(0), Me.pintMaxLength))
             objResult.AppendLine(vstrTab & "{")
             ' The message shows pintMaxLength, the same number compared against mLenB above.
             objResult.AppendLine(vstrTab & vbTab & String.Format("strMeg = ""{0}が長すぎます（最大長：{1}バイト）""", vstrTitle.Replace(vbCrLf, "").Replace(vbCr, "").Replace(vbLf, ""), Me.pintMaxLength))
