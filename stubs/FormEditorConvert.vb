@@ -5,7 +5,8 @@
 Namespace FENDADEX.EV.AF.FormEditor.Convert
     ''' <summary>
     ''' 旧エディタの定数。値は現行エディタの明細コントロールと同じ（pChkPoint：0 範囲外、3 コントロール本体、
-    ''' 4 繰り返し領域。種類は basAdvEditCommon.enumControlType、区分 3 はエディットコントロール）。
+    ''' 4 繰り返し領域。種類は basAdvEditCommon.enumControlType（CtrlTypeText は日付テキスト 4）、
+    ''' 区分 3 はエディットコントロール）。
     ''' </summary>
     Public Module [Const]
         Public Enum PointCtrlTypeConst As Short
@@ -15,7 +16,7 @@ Namespace FENDADEX.EV.AF.FormEditor.Convert
         End Enum
 
         Public Enum BaseCtrlTypeConst As Short
-            CtrlTypeText = 1
+            CtrlTypeText = 4
             CtrlTypeDrop = 3
         End Enum
 

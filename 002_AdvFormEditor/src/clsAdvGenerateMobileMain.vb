@@ -31,4 +31,19 @@ Partial Public Class clsAdvGenerateMobileMain
         Return strflowHTML.ToString()
     End Function
 
+    ''' =========================================================================
+    ''' <summary>
+    '''     携帯画面の設定ファイル（ASPXファイルのパス & ".Form.config"）を出力する関数。
+    '''     clsAdvFormDBAccess.mGetDeSerializeData がこのファイルを読み込む。
+    ''' </summary>
+    ''' <param name="vstrOutputPath">出力したASPXファイルパス</param>
+    ''' =========================================================================
+    Private Sub mCreateConfig(ByVal vstrOutputPath As String)
+        Dim objAdvFormDB As New FENDADEX.EV.AF.Mobile.Form.Function.clsAdvFormDBAccess
+        Using objWriter As New IO.StreamWriter(vstrOutputPath & ".Form.config")
+            Dim objSerializer As New Xml.Serialization.XmlSerializer(GetType(FENDADEX.EV.AF.Mobile.Form.Function.clsAdvFormDBAccess))
+            objSerializer.Serialize(objWriter, objAdvFormDB)
+        End Using
+    End Sub
+
 End Class

@@ -108,7 +108,7 @@ Public Class clsMethodConvert
                     ' filled field by field, including the connection and login fields.
                     objDrop.pobjMasterConfig = New clsAdvMasterData()
                     objDrop.pobjMasterConfig.pblnDetail = objOldDrop.pobjMasterConfig.pblnDetail
-                    objDrop.pobjMasterConfig.penumTableViewType = objOldDrop.pobjMasterConfig.penumTableViewType
+                    objDrop.pobjMasterConfig.penumTableViewType = CType(objOldDrop.pobjMasterConfig.penumTableViewType, FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumTableViewType)
                     objDrop.pobjMasterConfig.pshtColmnType = objOldDrop.pobjMasterConfig.pshtColmnType
                     objDrop.pobjMasterConfig.pshtMasterType = objOldDrop.pobjMasterConfig.pshtMasterType
                     objDrop.pobjMasterConfig.pstrConnectString = objOldDrop.pobjMasterConfig.pstrConnectString
@@ -191,7 +191,7 @@ Public Class clsMethodConvert
                 Dim objOldMaRef As FENDADEX.EV.AF.FormEditor.Convert.Entity.Control.clsCtrlMasterRefer = _
                     CType(vobjTarget.pobjCtrl, FENDADEX.EV.AF.FormEditor.Convert.Entity.Control.clsCtrlMasterRefer)
 
-                objMaRef.penumMasterReferType = objOldMaRef.penumMasterReferType
+                objMaRef.penumMasterReferType = CType(objOldMaRef.penumMasterReferType, Entity.Control.clsCtrlMasterRefer.enumMasterReferType)
                 objMaRef.pintCtrlWidth = objOldMaRef.pintCtrlWidth
                 If objOldMaRef.pobjMasterReferSetting IsNot Nothing Then
                     ' CType throws InvalidCastException if the copied object is not a
@@ -303,11 +303,11 @@ Public Class clsMethodConvert
                     objBox.pobjApplyInitialValue = _
                     New AdvFormEditor.Entity.Control.Property.clsTextBoxInitialValue()
                     objBox.pobjApplyInitialValue.penumApplyAgentType = _
-                        objOldBox.pobjApplyInitialValue.penumApplyAgentType
+                        CType(objOldBox.pobjApplyInitialValue.penumApplyAgentType, FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyAgentType)
                     objBox.pobjApplyInitialValue.penumApplyInitialType = _
-                        objOldBox.pobjApplyInitialValue.penumApplyInitialType
+                        CType(objOldBox.pobjApplyInitialValue.penumApplyInitialType, FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType)
                     objBox.pobjApplyInitialValue.penumApplySectionChange = _
-                        objOldBox.pobjApplyInitialValue.penumApplySectionChange
+                        CType(objOldBox.pobjApplyInitialValue.penumApplySectionChange, FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplySectionChange)
                 End If
 
                 objBox.pshtCharKind = objOldBox.pshtCharKind

@@ -899,6 +899,18 @@ Namespace Entity.Control
 
 #Region " Column Info. "
 
+        ''' <summary>
+        ''' 対象カラム・サブカラムのデータ型とサイズを保持します。Nothing（サイズは -1）を渡した項目は
+        ''' コントロールの設定から求めます：データ型はコントロールの列型、サイズは pintSize、
+        ''' サブカラム（マスタ参照の隠し項目）は文字型で、サイズは隠し項目の最大長です。
+        ''' </summary>
+        Public Sub mSetDBTableColumnInfo(ByVal venumColumnType As ColumnType?, ByVal venumSubColumnType As ColumnType?, ByVal vintSubColumnSize As Integer?, ByVal vintColumnSize As Integer)
+            Me._penumColumnTypeName = If(venumColumnType, Me.pobjCtrl.penumColumnTypeName)
+            Me._pintColumnSize = If(vintColumnSize = -1, Me.pintSize, vintColumnSize)
+            Me._penumSubColumnTypeName = If(venumSubColumnType, ColumnType.varcharType)
+            Me._pintSubColumnSize = If(vintSubColumnSize, If(TypeOf Me.pobjCtrl Is clsCtrlMasterRefer, CType(Me.pobjCtrl, clsCtrlMasterRefer).pintHiddenMaxLength, 0))
+        End Sub
+
         Public Shared Sub mClearDBTableColumnInfo(Optional ByRef robjForm As clsForm = Nothing)
             Dim vobjControls() As clsControl
             ' Uses the given form, or the current form when none is passed; robjForm itself is not

@@ -94,6 +94,18 @@ Public Class clsAdvBlockCtrl
   End Property
 
   Private _pintItemMaxNumber As Nullable(Of Integer) = Nothing
+  ''' <summary>
+  ''' 項目の最大数（実データのブロックで１行に含まれる項目数の最大）を取得します。mResetMemory まで保持します。
+  ''' </summary>
+  Public ReadOnly Property pintItemMaxNumber() As Integer?
+    Get
+      If Me._pintItemMaxNumber Is Nothing Then
+        Dim aobjLines() As Entity.Line.clsLineCtrlBase = Me.pobjEntBlock.GetLines()
+        Me._pintItemMaxNumber = If(aobjLines Is Nothing, 0, aobjLines.Max(Function(p) p.GetItems().Length))
+      End If
+      Return Me._pintItemMaxNumber
+    End Get
+  End Property
 
  
   Public Sub ResetEntBlock()

@@ -179,6 +179,45 @@ XmlInclude(GetType(clsAdvDetailTextCtrl))>
         Public Sub New()
         End Sub
 
+        ''' <summary>
+        ''' コントロール種類（enumControlType の値）の表示コントロールを作成します。vblnDetail が True の場合は
+        ''' 明細用クラスのある種類を明細用で作成します。表示クラスのない種類は Nothing を返します。
+        ''' </summary>
+        Public Shared Function mCreateCtrl(ByVal vshtCtrlType As Short, ByVal vblnDetail As Boolean) As clsAdvCtrlBase
+            Select Case vshtCtrlType
+                Case 1
+                    If vblnDetail Then Return New clsAdvDetailTextCtrl
+                    Return New clsAdvTextCtrl
+                Case 2
+                    Return New clsAdvTextAreaCtrl
+                Case 3
+                    If vblnDetail Then Return New clsAdvDetailDropDownCtrl
+                    Return New clsAdvDropDownCtrl
+                Case 4
+                    If vblnDetail Then Return New clsAdvDetailDateTextCtrl
+                    Return New clsAdvDateTextCtrl
+                Case 5
+                    If vblnDetail Then Return New clsAdvDetailCheckBoxCtrl
+                    Return New clsAdvCheckBoxCtrl
+                Case 6
+                    If vblnDetail Then Return New clsAdvDetailRadioButtonCtrl
+                    Return New clsAdvRadioButtonCtrl
+                Case 7
+                    Return New clsAdvCalcTextCtrl
+                Case 9
+                    Return New clsAdvJobNumCtrl
+                Case 10
+                    If vblnDetail Then Return New clsAdvDetailRouteFinderCtrl
+                    Return New clsAdvRouteFinderCtrl
+                Case 11
+                    If vblnDetail Then Return New clsAdvDetailMasterReferCtrl
+                    Return New clsAdvMasterReferCtrl
+                Case 15
+                    Return New clsAdvReferenceCtrl
+            End Select
+            Return Nothing
+        End Function
+
 #End Region
 
 #Region " 初期化処理 "

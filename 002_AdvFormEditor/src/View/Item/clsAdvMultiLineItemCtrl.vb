@@ -466,6 +466,16 @@ Namespace View.Item
         End Sub
 
         ''' <summary>
+        ''' 指定した種類の新しいコントロールを入力域の大きさで作成し、AddCtrlObject で追加します。
+        ''' </summary>
+        Public Function AddCtrl(ByVal vshtCtrlType As Short, ByRef rshtSize As Short) As Boolean
+            Dim objCtrl As Control.clsAdvCtrlBase = Control.clsAdvCtrlBase.mCreateCtrl(vshtCtrlType, False)
+            If objCtrl Is Nothing Then Return False
+            objCtrl.mInit(CShort(pshtInputX + 2), CShort(pshtInputY + 2), CShort(pshtInputWidth - 2), CShort(pshtInputHeight - 2))
+            Return AddCtrlObject(objCtrl, rshtSize)
+        End Function
+
+        ''' <summary>
         ''' A new instance of the matching class is filled through pCopy and wrapped in a
         ''' clsAdvEditCtrl, rather than storing robjCtrl itself. Controls are stored from slot 1
         ''' upward. A kind not listed here returns False with the count unchanged.

@@ -661,6 +661,26 @@ Namespace View.Line
     End Sub
 
     ''' <summary>
+    ''' 指定した種類の明細コントロールを行の末尾（項目 ITEMINDEX）に追加します。
+    ''' 明細用の表示クラスがない種類は追加せず False を返します。
+    ''' </summary>
+    Public Overrides Function AddCtrl(ByVal vshtCtrlType As Short, ByRef rshtSize As Short) As Boolean
+        Dim objCtrl As Control.clsAdvDetailCtrlBase = TryCast(Control.clsAdvCtrlBase.mCreateCtrl(vshtCtrlType, True), Control.clsAdvDetailCtrlBase)
+        If objCtrl Is Nothing Then Return False
+        objCtrl.mInit(CShort(pshtInputX + 2), CShort(pshtInputY + 2), CShort(_pshtInputWidth - 2), CShort(_pshtInputHeight - 2))
+
+        AddDummyCtrl()
+        Dim objItem As New Item.clsAdvDetailLineItemCtrl
+        ReDim objItem.pobjCtrl(ITEMINDEX)
+        objItem.pobjCtrl(ITEMINDEX) = New Control.clsAdvEditCtrl
+        objItem.pobjCtrl(ITEMINDEX).pshtCtrlType = vshtCtrlType
+        objItem.pobjCtrl(ITEMINDEX).pobjCtrl = objCtrl
+        ReDim Preserve pobjCtrl(pshtCtrlCnt + 1)
+        pobjCtrl(pshtCtrlCnt) = objItem
+        Return True
+    End Function
+
+    ''' <summary>
     ''' vshtCtrlCount is the 1-based index of the control to remove. This method always returns
     ''' True. It shrinks the array to pshtCtrlCnt - 1 but does not change pshtCtrlCnt, so the caller
     ''' has to lower the count afterwards.
