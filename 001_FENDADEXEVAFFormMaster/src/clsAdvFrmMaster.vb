@@ -1532,6 +1532,7 @@ Public Class clsAdvFrmMaster
         robjTableCell = New HtmlTableCell("td")
         robjTableCell.ColSpan = 2
         robjTableCell.Attributes.Add("class", "label_right")
+        Dim robjConditionCell As HtmlTableCell = robjTableCell
         Dim robjTable As New HtmlTable
         Dim robjTR As New HtmlTableRow
         Dim robjTD As New HtmlTableCell
@@ -1580,8 +1581,8 @@ Public Class clsAdvFrmMaster
         robjTableCell.InnerHtml = "&nbsp;"
         robjTR.Controls.Add(robjTableCell)
         robjTable.Controls.Add(robjTR)
-        robjTableCell.Controls.Add(robjTable)
-        robjTableRow.Controls.Add(robjTableCell)
+        robjConditionCell.Controls.Add(robjTable)
+        robjTableRow.Controls.Add(robjConditionCell)
         rhtmlReturn.Controls.Add(robjTableRow)
         Return rhtmlReturn
     End Function
