@@ -138,7 +138,8 @@ Public Class frmAdvMobileMain
                 End If
 
                 '1:系統図
-                If (objAdvEditLayoutRegistData.mGetRegistLayoutFile(_strFormNo, 1, strLayout, strErrMsg)) Then
+                blnRet = objAdvEditLayoutRegistData.mGetRegistLayoutFile(_strFormNo, 1, strLayout, strErrMsg)
+                If (blnRet) Then
                     pobjAdvForm = AdvFormEditor.Logic.FormCommon.clsSerializer.DeSerializeFormXMLString(strLayout)
                     pobjAdvForm.pstrName = _strFormName
                     If (pobjAdvForm IsNot Nothing) Then
