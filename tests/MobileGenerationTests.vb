@@ -129,11 +129,12 @@ Public Class MobileGenerationTests
 
     <Fact>
     Public Sub MobileDialogStopsWhenLayoutNotRead()
-        ' No database is set up for the tests: the layout cannot be read, and the dialog says it stopped
-        Dim astrMessage As String() = mClickOK("F01", Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName)
+        ' No layout row is registered for this form number: the dialog says it stopped, with the "not found" message
+        Dim astrMessage As String() = mClickOK("NOLAYOUT", Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName)
         Assert.Equal(2, astrMessage.Length)
         Assert.Equal("モバイル用フォームを出力します。よろしいですか？", astrMessage(0))
         Assert.StartsWith("モバイル用フォーム出力処理を中止しました。" & vbLf, astrMessage(1))
+        Assert.Contains("見つかりませんでした", astrMessage(1))
     End Sub
 
     ''' <summary>
