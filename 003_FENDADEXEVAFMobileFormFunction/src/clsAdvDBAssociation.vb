@@ -1162,9 +1162,10 @@ Public Class clsAdvDBAssociation
             Dim objFormat As clsAdvFormatBase
             For Each objItem As clsAdvCtrlColumn In aobjItems
                 If objItem.pastrCtrlName.Length = 0 Then Throw New Exception("コントロール名が設定されていない項目があります")
-                ' Only the first row is used. Every item's pstrColumnName must be a column of
-                ' the table, and a null leaves the control unchanged.
-                If Not IsDBNull(vdtData.Rows(0)(objItem.pstrColumnName)) Then
+                ' Only the first row is used. A null leaves the control unchanged, as does a
+                ' column the table lacks: DataSet XML leaves out null values, so a column null
+                ' in every row (e.g. read-only at the stage it was saved in) is not read back.
+                If vdtData.Columns.Contains(objItem.pstrColumnName) AndAlso Not IsDBNull(vdtData.Rows(0)(objItem.pstrColumnName)) Then
                     '' インスタンス
                     objFormat = objItem.pobjFormat
                     '' フォーマットに沿って設定
@@ -1200,7 +1201,7 @@ Public Class clsAdvDBAssociation
                     For Each objItem As clsAdvCtrlColumn In aobjItems
                         If objItem.pastrCtrlName.Length = 0 Then Throw New Exception("コントロール名が設定されていない項目があります")
 
-                        If Not IsDBNull(odrData.Item(objItem.pstrColumnName)) Then
+                        If vdtData.Columns.Contains(objItem.pstrColumnName) AndAlso Not IsDBNull(odrData.Item(objItem.pstrColumnName)) Then
                             objFormat = objItem.pobjFormat
 
                             ' Whitespace-only values are still written to the control but do
