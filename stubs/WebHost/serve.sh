@@ -1,8 +1,9 @@
 #!/usr/bin/env bash
 # Serves a site folder under Mono with the web host stand-in: bash stubs/WebHost/serve.sh SITE PORT
 # (after `dotnet build AdvForm.slnx`). Copies 001, 003, stubs/ and the host into SITE/bin, writes SITE/web.config
-# with the stand-ins' settings (the jobs file SITE/jobs.xml, the user directory SITE/directory.xml), puts
-# stubs/vbnc on PATH for ASP.NET's VB compiles, prints the pages' addresses and runs the host.
+# with the stand-ins' settings (the jobs file SITE/jobs.xml, the user directory SITE/directory.xml; where the site
+# has none, a job 1 of applicant U1 and that user), puts stubs/vbnc on PATH for ASP.NET's VB compiles, prints the
+# pages' addresses (a generated page's for job 1, user U1) and runs the host.
 set -eu
 site=$(realpath "$1"); port=$2
 root=$(realpath "$(dirname "$0")/../..")
@@ -29,7 +30,12 @@ cat > "$site/web.config" <<CONFIG
   </system.web>
 </configuration>
 CONFIG
+[[ -f "$site/jobs.xml" ]] || echo '<jobs><job no="1" applicant="U1" /></jobs>' >"$site/jobs.xml"
+[[ -f "$site/directory.xml" ]] || echo '<directory><user no="U1" name="山田 太郎" /></directory>' >"$site/directory.xml"
 export PATH="$root/stubs:$PATH" MONO_IOMAP=all
-for page in "$site"/*.aspx; do echo "http://127.0.0.1:$port/$(basename "$page")"; done
+for page in "$site"/*.aspx; do
+  page=$(basename "$page"); [[ $page == Mobile* ]] && page+='?JobNum=1&UserNum=U1&StageLabel='
+  echo "http://127.0.0.1:$port/$page"
+done
 cd "$site"
 exec mono bin/WebHost.exe "$site" "$port"
