@@ -8,6 +8,7 @@ Imports AdvFormEditor.Entity.Control
 Imports AdvFormEditor.Logic.FormCtrl
 Imports Mobile = FENDADEX.EV.AF.Mobile.Form.Function
 
+<Collection("AdvFormEditor globals")>
 Public Class MobileGenerationTests
     ''' <summary>
     ''' A form built through the editor's form controller: a line block (a text with the applicant's name; a
@@ -66,13 +67,18 @@ Public Class MobileGenerationTests
         If vshtBlock = 1 Then vobjController.AddMultiLineCtrl(vshtType) Else vobjController.AddDetailCtrl(vshtType)
     End Sub
 
-    ''' <summary>Generates the form's page into a new folder; returns the page's path.</summary>
-    Private Shared Function mGenerate(ByVal vobjForm As clsForm) As String
-        Dim strPath As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "MobileF01.aspx")
-        Directory.CreateDirectory(Path.GetDirectoryName(strPath))
-        Dim strErr As String = Nothing
-        Assert.True(New clsAdvGenerateMobileMain(vobjForm).mGenerateASPX(strPath, strErr), strErr)
-        Return strPath
+    ''' <summary>
+    ''' Registers the form's layout as form F01 through the editor's database (the SQL Server stand-in), as the
+    ''' editor's register command does, and writes its page with the mobile page dialog's OK into a new folder;
+    ''' returns the page's path (folder/F01/MobileF01.aspx).
+    ''' </summary>
+    Friend Shared Function mGenerate(ByVal vobjForm As clsForm) As String
+        Dim strError As String = Nothing
+        Dim objLayout As New clsAdvEditLayoutRegistData With {.FormNo = "F01", .LayoutFile = Logic.FormCommon.clsSerializer.SerializeFormXMLString(vobjForm)}
+        Assert.True(objLayout.mCreateData(strError), strError)
+        Dim strDir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Assert.Equal({"モバイル用フォームを出力します。よろしいですか？", "モバイル用フォームの出力を完了しました。"}, mClickOK("F01", strDir))
+        Return Path.Combine(strDir, "F01", "MobileF01.aspx")
     End Function
 
     <Fact>
