@@ -12,10 +12,11 @@ Imports Mobile = FENDADEX.EV.AF.Mobile.Form.Function
 Public Class MobileGenerationTests
     ''' <summary>
     ''' A form built through the editor's form controller: a line block (a text with the applicant's name; a
-    ''' number with a calculation; a check box, radio buttons and, if asked, a date) and a detail block (quantity,
-    ''' price and their subtotal, with a total); control IDs and columns numbered in order.
+    ''' number, 100 at first, with a calculation; a check box, radio buttons and, if asked, a date, today at first)
+    ''' and a detail block (quantity, price and their subtotal, with a total); the text and the detail block are
+    ''' written at stage S1; control IDs and columns numbered in order.
     ''' </summary>
-    Private Shared Function mCreateForm(ByVal vblnDate As Boolean) As clsForm
+    Friend Shared Function mCreateForm(ByVal vblnDate As Boolean) As clsForm
         pobjAdvForm = New clsForm With {.pstrName = "出張申請", .pstrTableName = "T_TRIP", .pobjBlock = New clsBlockCtrl(0) {}}
         pobjAdvForm.pobjBlock(0) = New clsBlockCtrl(clsDefinition.enumBlockType.DummyBlock)
         pobjAdvSelect = New clsAdvSelect
@@ -33,6 +34,7 @@ Public Class MobileGenerationTests
         mAddControl(objController, 1, 3, enumControlType.RadioButtonControl)
         If vblnDate Then mAddControl(objController, 1, 3, enumControlType.DateControl)
         For intColumn As Short = 1 To 3
+            pobjAdvForm.pobjBlock(2).pobjBlock.pobjColumn(intColumn).pobjColumn.pstrRight = "S1"
             mAddControl(objController, 2, intColumn, If(intColumn = 3, enumControlType.DetailCalc, enumControlType.TextBoxControl))
         Next
 
@@ -46,6 +48,8 @@ Public Class MobileGenerationTests
         objDetail.pstrSumColumn = aobjColumn(2).pstrCtrlKeyID
         Dim aobjLine2 = objLines(2).pobjItem(1).pobjControl
         CType(aobjLine2(2).pobjCtrl, clsCtrlTextBox).pshtGenre = clsDefinition.enumTextBoxType.Number
+        CType(aobjLine2(2).pobjCtrl, clsCtrlTextBox).pstrInitial = "100"
+        If vblnDate Then CType(objLines(3).pobjItem(1).pobjControl(4).pobjCtrl, clsCtrlDate).pshtInitial = 1
         CType(aobjLine2(3).pobjCtrl, clsCtrlCalc).pstrCalcMethod = {"<" & aobjLine2(2).pstrCtrlKeyID & ">*", "1.1"}
         CType(objLines(1).pobjItem(1).pobjControl(2).pobjCtrl, clsCtrlTextBox).pobjApplyInitialValue = New [Property].clsTextBoxInitialValue(
             FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserName, FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyAgentType.Applicant,
@@ -112,7 +116,7 @@ Public Class MobileGenerationTests
             Function(c) String.Format(" {0}|{1}|{2}|{3}|{4}|{5}", String.Join("/", c.pastrCtrlName), c.pstrColumnName, c.pstrTitleCtrlName, c.pobjFormat.GetType.Name.Substring(12), c.pstrInputStage, c.penumInputType))))).ToArray
         Assert.Equal({"T_TRIP Main 0: txt002|txt002|tdLabel001|Char|S1|MustType txt004|txt004|tdLabel003|Numeric||OptionalType calc005|calc005|tdLabel003|Numeric||OptionalType" &
                       " chk007|chk007|tdLabel006|Check||OptionalType rdo008001/rdo008002|rdo008|tdLabel006|Normal||OptionalType date009|date009|tdLabel006|Date||OptionalType tal018|tal018||Numeric||OptionalType",
-                      "T_TRIP_D Detail 2: txtCol011|txtCol011|tdLabelCol010|Numeric||OptionalType txtCol013|txtCol013|tdLabelCol012|Numeric||OptionalType dcalCol015|dcalCol015|tdLabelCol014|Numeric||OptionalType"}, astrTable)
+                      "T_TRIP_D Detail 2: txtCol011|txtCol011|tdLabelCol010|Numeric|S1|OptionalType txtCol013|txtCol013|tdLabelCol012|Numeric|S1|OptionalType dcalCol015|dcalCol015|tdLabelCol014|Numeric|S1|OptionalType"}, astrTable)
         Dim objText = objConfig.paobjDBAssociation(0).paobjItem(0)
         Assert.Equal(FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserName, CType(objText.pobjFormat.pobjDefaultValue, Mobile.clsAdvDefaultApplicantValue).penumApplyInitialType)
         Assert.Equal("ime-mode:active;", CType(objText.paobjHTMLCustom(0), Mobile.clsAdvHTMLCustomAttribute).pstrItem)
