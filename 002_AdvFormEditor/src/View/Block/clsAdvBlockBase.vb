@@ -206,10 +206,8 @@ Public MustInherit Class clsAdvBlockBase
   ''' <remarks>
   ''' ※継承先にて実装すること
   ''' </remarks>
-  Public Function pChkPoint(ByVal vintX As Integer, _
+  Public Overridable Function pChkPoint(ByVal vintX As Integer, _
                             ByVal vintY As Integer) As Short
-    ' Not Overridable. A call through a clsAdvBlockBase reference always returns 0, whatever the
-    ' runtime type.
     Return Nothing
   End Function
 #End Region

@@ -300,10 +300,9 @@ Namespace View.Block
     ''' <remarks>
     ''' ※継承先にて実装すること
     ''' </remarks>
-    Public Function pChkPoint(ByVal vintX As Integer, _
+    Public Overrides Function pChkPoint(ByVal vintX As Integer, _
                               ByVal vintY As Integer) As Short
-      ' This hides the base version rather than overriding it. It runs only when called through a
-      ' clsAdvBlockLabel reference, and returns 1 on a hit and 0 otherwise.
+      ' Returns 1 on a hit and 0 otherwise.
       Dim clsBlockPos As System.Drawing.Rectangle   '範囲
       pChkPoint = 0
       clsBlockPos.X = CInt(Me.pshtX)

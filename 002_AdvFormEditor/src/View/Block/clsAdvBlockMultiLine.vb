@@ -196,7 +196,7 @@ Public Class clsAdvBlockMultiLine
     ''' <summary>
     ''' マウス座標から範囲判定
     ''' </summary>
-    Public Overloads Function pChkPoint(ByVal vintX As Integer, ByVal vintY As Integer) As Short
+    Public Overrides Function pChkPoint(ByVal vintX As Integer, ByVal vintY As Integer) As Short
         ' Returns the hit line's own code, 2 for the block area outside any line, or 0 when the
         ' point is outside the block.
         Dim shtReturn As Short = 0

@@ -502,7 +502,7 @@ Namespace View.Block
         ''' <param name="vintY">Y座標</param>
         ''' <returns>1:セレクトエリア外　2:セレクトエリア内</returns>
         ''' <remarks></remarks>
-        Public Function pChkPoint(vintX As Integer, vintY As Integer) As Short
+        Public Overrides Function pChkPoint(vintX As Integer, vintY As Integer) As Short
             Dim sht As Short = 0
             With CType(pobjEntLine, clsBlockDetail)
 
