@@ -145,6 +145,8 @@ Public Class clsAdvFormControl
     End Function
 
     Public Sub AddBlock(ByVal vshtBlockType As Short)
+        ' 新しいブロックの名前付け（GetNewBlockName）が既存ブロックを数えるので、配列を先に用意する
+        If pobjAdvForm.pobjBlock Is Nothing Then ReDim pobjAdvForm.pobjBlock(0)
         AddBlockObj(New clsBlockCtrl(vshtBlockType, 0))
     End Sub
 
