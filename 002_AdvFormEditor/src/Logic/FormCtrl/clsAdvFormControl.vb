@@ -160,7 +160,7 @@ Public Class clsAdvFormControl
         ReDim Preserve pobjAdvForm.pobjBlock(pintBlock)
         ' Slot 0 must hold a placeholder block, because SetLayoutBlock walks every entry of
         ' pobjBlock.
-        If pobjAdvForm.pobjBlock(0) Is Nothing Then pobjAdvForm.pobjBlock(0) = New clsBlockCtrl(0, 0)
+        If pobjAdvForm.pobjBlock(0) Is Nothing Then pobjAdvForm.pobjBlock(0) = New clsBlockCtrl(clsDefinition.enumBlockType.DummyBlock, 0)
         pobjAdvForm.pobjBlock(pintBlock) = vobjBlock
         ' Every block kind that adds to the expand count here is subtracted again in DeleteBlock.
         ' Keep the two in step.
@@ -200,7 +200,7 @@ Public Class clsAdvFormControl
         End If
         With objBlock
             ReDim Preserve .pobjBlock(0)
-            objBlock.pobjBlock(0) = New clsBlockCtrl(0, 0)
+            objBlock.pobjBlock(0) = New clsBlockCtrl(clsDefinition.enumBlockType.DummyBlock, 0)
             ' Rebuilds the block array without vshtBlockNum. Later blocks move down one slot and
             ' their layout is reset at the new index. With blocks 1..4 and vshtBlockNum 2, block 3
             ' becomes 2 and block 4 becomes 3.
