@@ -6,6 +6,10 @@ Namespace Entity.Block
     ''' PDF through the MustOverride properties below.
     ''' </summary>
     <Serializable()> _
+    <Xml.Serialization.XmlInclude(GetType(clsBlockDummy))> _
+    <Xml.Serialization.XmlInclude(GetType(clsBlockLabel))> _
+    <Xml.Serialization.XmlInclude(GetType(clsBlockDetail))> _
+    <Xml.Serialization.XmlInclude(GetType(clsBlockMultiLine))> _
     Public MustInherit Class clsBlockBase
 
         ''' <summary>

@@ -11,6 +11,9 @@ Namespace Entity.Control
     <Serializable()> _
     <System.Xml.Serialization.XmlInclude(GetType(clsCtrlInputBase))> _
     <System.Xml.Serialization.XmlInclude(GetType(clsCtrlRadio))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlDummy))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlLabel))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlDrop))> _
     Public MustInherit Class clsCtrlBase
         ''' <summary>
         ''' Prefixed to the ID from mGetHTMLControlID to form label IDs for the fore and back colour
@@ -203,6 +206,19 @@ Namespace Entity.Control
     ''' </summary>
     ''' <remarks></remarks>
     <Serializable()> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlTextBox))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlTextArea))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlDate))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlCheck))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlRadioGroup))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlCalc))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlJobNo))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlRouteFinder))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlMasterRefer))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlDetailTally))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlDetailCalc))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlDMAttribute))> _
+    <System.Xml.Serialization.XmlInclude(GetType(clsCtrlReference))> _
     Public MustInherit Class clsCtrlInputBase : Inherits clsCtrlBase
 
     End Class
