@@ -30,11 +30,7 @@ Namespace View.Control
       MyBase.New()
     End Sub
 
-    ''' <summary>
-    ''' Shadows, so callers holding a clsAdvCtrlBase reference reach the base mInit. This type code
-    ''' and kind are set only when it is called on this class directly.
-    ''' </summary>
-    Public Shadows Sub mInit(ByVal vshtX As Short, ByVal vshtY As Short, ByVal vshtWidth As Short, ByVal vshtHeight As Short)
+    Public Overrides Sub mInit(ByVal vshtX As Short, ByVal vshtY As Short, ByVal vshtWidth As Short, ByVal vshtHeight As Short)
       pshtWidth = vshtWidth
       pshtHeight = vshtHeight
       pshtType = 10
