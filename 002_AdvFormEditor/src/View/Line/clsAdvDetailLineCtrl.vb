@@ -662,12 +662,14 @@ Namespace View.Line
 
     ''' <summary>
     ''' 指定した種類の明細コントロールを行の末尾（項目 ITEMINDEX）に追加します。
-    ''' 明細用の表示クラスがない種類は追加せず False を返します。
+    ''' 明細用の表示クラスがない種類、または列にコントロールがすでにある場合は追加せず False を返します
+    ''' （列のコントロールは１つ：pobjEntControl は項目 1 の実データを引く）。
     ''' </summary>
     Public Overrides Function AddCtrl(ByVal vshtCtrlType As Short, ByRef rshtSize As Short) As Boolean
         Dim objCtrl As Control.clsAdvDetailCtrlBase = TryCast(Control.clsAdvCtrlBase.mCreateCtrl(vshtCtrlType, True), Control.clsAdvDetailCtrlBase)
-        If objCtrl Is Nothing Then Return False
-        objCtrl.mInit(CShort(pshtInputX + 2), CShort(pshtInputY + 2), CShort(_pshtInputWidth - 2), CShort(_pshtInputHeight - 2))
+        If objCtrl Is Nothing OrElse pshtCtrlCnt > 0 Then Return False
+        ' 高さは明細１行分（pPaint と同じく行の間隔 26 のうち 22）。コントロールは行数分を繰り返して描く
+        objCtrl.mInit(CShort(pshtInputX + 2), CShort(pshtInputY + 2), CShort(_pshtInputWidth - 2), CShort(ADV_EDIT_BATR_DROWHEIGHT - 4))
 
         AddDummyCtrl()
         Dim objItem As New Item.clsAdvDetailLineItemCtrl
