@@ -1053,7 +1053,7 @@ Public Module basAdvEditCommon
     '実行ファイルのフォルダパス
     Public Function mGetAppPath() As String
         Dim strPath As String = System.Reflection.Assembly.GetExecutingAssembly().Location
-        strPath = Left(strPath, InStrRev(strPath, "\") - 1)
+        strPath = Path.GetDirectoryName(strPath)
         Return strPath
     End Function
 
