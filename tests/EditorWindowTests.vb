@@ -1,0 +1,121 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports AdvFormEditor
+Imports AdvFormEditor.Entity.Block
+Imports AdvFormEditor.Entity.Control
+
+''' <summary>
+''' The editor's main window and the classes it drives. Each test opens the window, whose Load sets
+''' the editor's globals and a new form; the globals make these tests one sequence.
+''' </summary>
+Public Class EditorWindowTests
+
+    ''' <summary>A new form with one multi-line block (three lines) and a text box in line 1.</summary>
+    Private Shared Function mFormWithTextBox() As frmAdvEditMain
+        Dim frmMain As New frmAdvEditMain
+        frmMain.Show()
+        pobjFormController.AddBlock(clsDefinition.enumBlockType.MultiLineBlock)
+        mSelect(1, 1, 0)
+        pobjFormController.AddMultiLineCtrl(enumControlType.TextBoxControl)
+        Return frmMain
+    End Function
+
+    Private Shared Sub mSelect(ByVal vshtLine As Short, ByVal vshtItem As Short, ByVal vshtCtrl As Short)
+        pobjAdvSelect.pblnSelect = True
+        pobjAdvSelect.pshtSelctBlock = 1
+        pobjAdvSelect.pshtSelctBlockType = clsDefinition.enumBlockType.MultiLineBlock
+        pobjAdvSelect.pshtSelectLine = vshtLine
+        pobjAdvSelect.pshtSelectLineItem = vshtItem
+        pobjAdvSelect.pshtSelectCtrl = vshtCtrl
+        pobjAdvSelect.pshtSelectCtrlType = If(vshtCtrl > 0, enumControlType.TextBoxControl, 0)
+    End Sub
+
+    Private Shared Function mLine(ByVal vshtLine As Short) As Entity.Item.clsItemBase
+        Return pobjAdvForm.pobjBlock(1).pobjBlock.pobjLine(vshtLine).pobjItem(1)
+    End Function
+
+    Private Shared Sub mReLayout(ByVal vobjGraphics As Graphics)
+        pobjAdvBlockLayout = New clsAdvBlockLayout
+        pobjAdvForm.pobjBlockLayout = pobjAdvBlockLayout
+        pobjAdvBlockLayout.mReCreateLayoutBlock(vobjGraphics)
+    End Sub
+
+    <Fact>
+    Public Sub NewFormGetsBlockLineAndTextBox()
+        Using frmMain = mFormWithTextBox()
+            pobjFormController.AddLine(clsDefinition.enumLineType.MultiLine)
+            Assert.Equal(4, UBound(pobjAdvForm.pobjBlock(1).pobjBlock.pobjLine))
+            ' slot 1 of an item is its title label; the text box follows it
+            Assert.Equal(enumControlType.TextBoxControl, CType(mLine(1).pobjControl(2).pshtType, enumControlType))
+            Assert.IsType(Of clsCtrlTextBox)(mLine(1).pobjControl(2).pobjCtrl)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UndoTakesTheLastStepBackAndRedoRepeatsIt()
+        Using frmMain = mFormWithTextBox()
+            pobjAdvUndo.mSetUndo()
+            pobjFormController.AddBlock(clsDefinition.enumBlockType.LabelBlock)
+            Assert.Equal(2, UBound(pobjAdvForm.pobjBlock))
+            Assert.True(pobjAdvUndo.mUndo())
+            Assert.Equal(1, UBound(pobjAdvForm.pobjBlock))
+            Assert.True(pobjAdvUndo.mRedo())
+            Assert.Equal(clsDefinition.enumBlockType.LabelBlock, pobjAdvForm.pobjBlock(2).penumBlockType)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CopyAndPasteOfAControlGivesANewID()
+        Using frmMain = mFormWithTextBox(), objBitmap As New Bitmap(800, 400), objGraphics = Graphics.FromImage(objBitmap)
+            mReLayout(objGraphics)
+            mSelect(1, 1, 1)
+            pobjAdvClipboard.mSetClipboard()
+            mSelect(2, 1, 0)
+            Assert.True(pobjAdvClipboard.mCheckClipboard())
+            Assert.True(pobjAdvClipboard.mPasteClipboard(objGraphics))
+            Assert.Equal(enumControlType.TextBoxControl, CType(mLine(2).pobjControl(2).pshtType, enumControlType))
+            Assert.NotEqual(mLine(1).pobjControl(2).pstrCtrlKeyID, mLine(2).pobjControl(2).pstrCtrlKeyID)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LayoutPaintsTheFormAndPointFindsTheBlock()
+        Using frmMain = mFormWithTextBox(), objBitmap As New Bitmap(800, 400), objGraphics = Graphics.FromImage(objBitmap)
+            mReLayout(objGraphics)
+            Dim objArgs As New PaintEventArgs(objGraphics, New Rectangle(0, 0, 800, 400))
+            pobjAdvEditWork.pViewGrid(objArgs)
+            pobjAdvBlockLayout.pobjBlock(1).pobjBlock.pPaint(objArgs)
+            mSelect(1, 1, 1)
+            pobjAdvSelect.pSetNowRect()
+            pobjAdvSelect.pPaint(objArgs)
+
+            With pobjAdvBlockLayout.pobjBlock(1).pobjBlock
+                Assert.True(pobjAdvBlockLayout.pChkPoint(.pshtX + .pshtWidth - 3, .pshtY + .pshtHeight - 3) > 0)
+                Assert.Equal(0, pobjAdvBlockLayout.pChkPoint(.pshtX + .pshtWidth + 3, .pshtY + .pshtHeight + 3))
+            End With
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TextBoxInitialValueIsWrittenBack()
+        Using frmMain = mFormWithTextBox()
+            mSelect(1, 1, 1)
+            Dim tmrDialog As New Timer With {.Interval = 200}
+            AddHandler tmrDialog.Tick, Sub()
+                                           Dim frmInitial = Application.OpenForms.OfType(Of frmPE_TextBoxInitialValue).FirstOrDefault()
+                                           If frmInitial Is Nothing Then Exit Sub
+                                           tmrDialog.Stop()
+                                           DirectCast(frmInitial.Controls.Find("rdoApplyInfo", True)(0), RadioButton).Checked = True
+                                           DirectCast(frmInitial.Controls.Find("cmbApplyType", True)(0), ComboBox).SelectedItem = "申請者名"
+                                           DirectCast(frmInitial.Controls.Find("btnSave", True)(0), Button).PerformClick()
+                                       End Sub
+            tmrDialog.Start()
+            DirectCast(frmMain.MainMenuStrip.Items("mnuCtrl"), ToolStripMenuItem).DropDownItems("mnuCtrlInitialValue").PerformClick()
+
+            Dim objText = DirectCast(mLine(1).pobjControl(2).pobjCtrl, clsCtrlTextBox)
+            Assert.Equal(FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserName, objText.pobjApplyInitialValue.penumApplyInitialType)
+            Assert.Equal("申請者名", objText.pstrInitial)
+        End Using
+    End Sub
+
+End Class
