@@ -70,8 +70,9 @@ Partial Class frmAdvEditMain
         Me.mnuSep7 = New System.Windows.Forms.ToolStripSeparator
         Me.mnuCtrlInitialValue = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuCtrlMasterSetting = New System.Windows.Forms.ToolStripMenuItem
-        Me.lblFormNo = New System.Windows.Forms.ToolStripLabel
-        Me.txtFormNo = New System.Windows.Forms.ToolStripTextBox
+        Me.pnlFormNo = New System.Windows.Forms.Panel
+        Me.lblFormNo = New System.Windows.Forms.Label
+        Me.txtFormNo = New System.Windows.Forms.TextBox
         Me.pnlEdit = New System.Windows.Forms.Panel
         Me.picEdit = New System.Windows.Forms.PictureBox
         Me.prgProperty = New System.Windows.Forms.PropertyGrid
@@ -80,6 +81,7 @@ Partial Class frmAdvEditMain
         Me.dlgOpen = New System.Windows.Forms.OpenFileDialog
         Me.dlgSave = New System.Windows.Forms.SaveFileDialog
         Me.mnuMain.SuspendLayout()
+        Me.pnlFormNo.SuspendLayout()
         Me.pnlEdit.SuspendLayout()
         CType(Me.picEdit, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.stsMain.SuspendLayout()
@@ -87,7 +89,7 @@ Partial Class frmAdvEditMain
         '
         'mnuMain
         '
-        Me.mnuMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuFile, Me.mnuEdit, Me.mnuBlock, Me.mnuLine, Me.mnuCtrl, Me.lblFormNo, Me.txtFormNo})
+        Me.mnuMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuFile, Me.mnuEdit, Me.mnuBlock, Me.mnuLine, Me.mnuCtrl})
         Me.mnuMain.Location = New System.Drawing.Point(0, 0)
         Me.mnuMain.Name = "mnuMain"
         Me.mnuMain.Size = New System.Drawing.Size(1100, 24)
@@ -192,15 +194,30 @@ Partial Class frmAdvEditMain
         Me.mnuCtrl.Name = "mnuCtrl"
         Me.mnuCtrl.Text = "コントロール(&C)"
         '
+        'pnlFormNo
+        '
+        Me.pnlFormNo.Controls.Add(Me.lblFormNo)
+        Me.pnlFormNo.Controls.Add(Me.txtFormNo)
+        Me.pnlFormNo.Dock = System.Windows.Forms.DockStyle.Top
+        Me.pnlFormNo.Location = New System.Drawing.Point(0, 24)
+        Me.pnlFormNo.Name = "pnlFormNo"
+        Me.pnlFormNo.Size = New System.Drawing.Size(1100, 28)
+        Me.pnlFormNo.TabIndex = 4
+        '
         'lblFormNo
         '
+        Me.lblFormNo.Location = New System.Drawing.Point(12, 7)
         Me.lblFormNo.Name = "lblFormNo"
-        Me.lblFormNo.Text = "フォーム番号："
+        Me.lblFormNo.Size = New System.Drawing.Size(110, 16)
+        Me.lblFormNo.TabIndex = 0
+        Me.lblFormNo.Text = "フォーム番号(&N)："
         '
         'txtFormNo
         '
+        Me.txtFormNo.Location = New System.Drawing.Point(128, 4)
         Me.txtFormNo.Name = "txtFormNo"
-        Me.txtFormNo.Size = New System.Drawing.Size(100, 23)
+        Me.txtFormNo.Size = New System.Drawing.Size(120, 20)
+        Me.txtFormNo.TabIndex = 1
         '
         'pnlEdit
         '
@@ -259,12 +276,15 @@ Partial Class frmAdvEditMain
         Me.Controls.Add(Me.pnlEdit)
         Me.Controls.Add(Me.prgProperty)
         Me.Controls.Add(Me.stsMain)
+        Me.Controls.Add(Me.pnlFormNo)
         Me.Controls.Add(Me.mnuMain)
         Me.MainMenuStrip = Me.mnuMain
         Me.Name = "frmAdvEditMain"
         Me.Text = "申請フォームエディタ"
         Me.mnuMain.ResumeLayout(False)
         Me.mnuMain.PerformLayout()
+        Me.pnlFormNo.ResumeLayout(False)
+        Me.pnlFormNo.PerformLayout()
         Me.pnlEdit.ResumeLayout(False)
         CType(Me.picEdit, System.ComponentModel.ISupportInitialize).EndInit()
         Me.stsMain.ResumeLayout(False)
@@ -321,8 +341,9 @@ Partial Class frmAdvEditMain
     Friend WithEvents mnuSep7 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents mnuCtrlInitialValue As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuCtrlMasterSetting As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents lblFormNo As System.Windows.Forms.ToolStripLabel
-    Friend WithEvents txtFormNo As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents pnlFormNo As System.Windows.Forms.Panel
+    Friend WithEvents lblFormNo As System.Windows.Forms.Label
+    Friend WithEvents txtFormNo As System.Windows.Forms.TextBox
     Friend WithEvents pnlEdit As System.Windows.Forms.Panel
     Friend WithEvents picEdit As System.Windows.Forms.PictureBox
     Friend WithEvents prgProperty As System.Windows.Forms.PropertyGrid

@@ -117,7 +117,7 @@ Public Class frmAdvEditMain
             objHistory.FormName = pobjAdvForm.pstrName
             objHistory.Table = pobjAdvForm.pstrTableName
             objHistory.Aspx = "Mobile" & Me.txtFormNo.Text & ".aspx"
-            objHistory.RegDate = Now.ToString()
+            objHistory.RegDate = Now.ToString("yyyy/MM/dd HH:mm")
 
             If objLayout.mCreateData(strErr) AndAlso objHistory.mRegistFormData(blnInsert, strErr) Then
                 basWfs_OKMsg(ADV_ERR_CREATE)
