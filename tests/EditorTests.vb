@@ -103,10 +103,7 @@ Public Class EditorTests
         CType(pobjAdvForm.pobjBlock(1).pobjBlock, clsBlockLabel).pstrText = "申請内容"
         CType(pobjAdvForm.pobjBlock(2).pobjBlock, clsBlockDetail).pintLineCount = 1
         pobjAdvForm.pobjBlock(2).pobjBlock.pobjColumn(1).pobjColumn.pshtMust = 1
-        Dim aobjCtrl = pobjAdvForm.GetControls(False)
-        For intIndex = 0 To aobjCtrl.Length - 1
-            aobjCtrl(intIndex).SetHTMLControlID(intIndex + 1)
-        Next
+        pobjFormController.SetControlID()
         pobjAdvForm = clsSerializer.DeSerializeFormXMLString(clsSerializer.SerializeFormXMLString(pobjAdvForm))
 
         Dim intBlockIndex As Integer = 2

@@ -55,12 +55,7 @@ Public Class MobileGenerationTests
             FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserName, FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyAgentType.Applicant,
             FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplySectionChange.Another)
 
-        Dim intIndex As Integer = 1
-        For Each objControl In pobjAdvForm.GetControls(False)
-            objControl.SetHTMLControlID(intIndex)
-            objControl.SetColumnID(intIndex)
-            intIndex += 1
-        Next
+        pobjFormController.SetControlID()
         Return pobjAdvForm
     End Function
 

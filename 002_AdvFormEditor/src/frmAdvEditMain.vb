@@ -108,6 +108,7 @@ Public Class frmAdvEditMain
         If mCheckFormNo() = False Then Exit Sub
 
         Try
+            pobjFormController.SetControlID()
             Dim objLayout As New clsAdvEditLayoutRegistData
             objLayout.FormNo = Me.txtFormNo.Text
             objLayout.LayoutFile = clsSerializer.SerializeFormXMLString(pobjAdvForm)

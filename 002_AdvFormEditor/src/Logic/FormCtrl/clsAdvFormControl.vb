@@ -718,6 +718,19 @@ Public Class clsAdvFormControl
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' フォームのコントロールに、並び順の番号でHTMLのIDとDBカラムを振ります（登録前に行う）。
+    ''' カラム名が使用済みの場合、SetColumnID が番号を進め、以降のコントロールはその続きを使います。
+    ''' </summary>
+    Public Sub SetControlID()
+        Dim intIndex As Integer = 1
+        For Each objControl As clsControl In pobjAdvForm.GetControls(False)
+            objControl.SetHTMLControlID(intIndex)
+            objControl.SetColumnID(intIndex)
+            intIndex += 1
+        Next
+    End Sub
+
     Public Sub SetLayoutBlock()
         Dim idx As Integer
 
