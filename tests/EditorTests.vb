@@ -94,8 +94,8 @@ Public Class EditorTests
     End Sub
 
     ''' <summary>
-    ''' clsAdvGenerateMobileMain.mOutputMobileHtmlParts（Private、テンプレートの [@MOBILEHTML@] 行）と同じ手順で
-    ''' 各ブロックの GetHTMLLayoutBlock を並べる。フォームは frmAdvMobileMain の OK と同じく保存したレイアウトから読み直す。
+    ''' mGenerateASPX がテンプレートの [@MOBILEHTML@] 行に書くブロックのマークアップ。
+    ''' フォームは frmAdvMobileMain の OK と同じく保存したレイアウトから読み直す。
     ''' </summary>
     <Fact>
     Public Sub MobileBlockMarkup()
@@ -106,17 +106,11 @@ Public Class EditorTests
         pobjFormController.SetControlID()
         pobjAdvForm = clsSerializer.DeSerializeFormXMLString(clsSerializer.SerializeFormXMLString(pobjAdvForm))
 
-        Dim intBlockIndex As Integer = 2
-        Dim sb As New System.Text.StringBuilder
-        For Each objBlock In pobjAdvForm.pobjBlock
-            If objBlock.penumBlockType = enumBlockType.DetailBlock Then
-                objBlock.pobjBlock.pintBlockIndex = intBlockIndex
-                intBlockIndex += 1
-                objBlock.pobjBlock.pstrBlockName = objBlock.DetailBlockHeadID
-            End If
-            sb.Append(objBlock.pobjBlock.GetHTMLLayoutBlock(vbTab, True).Replace(vbTab, String.Empty))
-        Next
-        Assert.Equal("<div>申請内容</div><input type=""hidden"" id=""hdnDispDetail2_1"" runat=""server"" />
+        Dim strPath As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & ".aspx")
+        Dim strErr As String = ""
+        Assert.True(New clsAdvGenerateMobileMain(pobjAdvForm).mGenerateASPX(strPath, strErr), strErr)
+        Assert.Contains("<div id=""divFormData"">
+<div>申請内容</div><input type=""hidden"" id=""hdnDispDetail2_1"" runat=""server"" />
 <div class=""row_box"" id=""divRowBox2_1"" runat=""server"">
 <div class=""row_title"" onclick=""javascript:ChangeRowDisplay(getElementById('divDetail2_1'),getElementById('img2_1'));"">
 <img alt="""" src=""<%=ResolveUrl(""~/images/workflow/iconItemListPlusColor14.gif"")%>"" id=""img2_1"" /><%=mGetHtmlEncodeString(""明細行ブロック1"")%>1
@@ -166,7 +160,7 @@ Public Class EditorTests
 <div id=""lbltar017"" class=""disp_str"" runat=""server"" >
 <div class=""disp_val"" ><%=mGetHtmlEncodeString(tar017.Value) %></div>
 </div>
-", sb.ToString.Replace(vbCr, ""))
+", IO.File.ReadAllText(strPath).Replace(vbCr, ""))
     End Sub
 
     <Fact>
