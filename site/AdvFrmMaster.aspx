@@ -10,7 +10,8 @@
              New clsAdvFrmMasterItem(enumMasterItemType.Display, "名称", "75%", True, True, "NAME", "", enumMasterItemDisplayType.None, 2)}, _
             {New clsAdvFrmMasterSearch("コード", enumMasterSearchType.CharType, enumMasterSearchOption.NotOption, enumMasterSearchOption.NotOption, True, "CODE", "", ""), _
              New clsAdvFrmMasterSearch("名称", enumMasterSearchType.CharType, enumMasterSearchOption.VagueOption, enumMasterSearchOption.VagueOption, True, "NAME", "", ""), _
-             New clsAdvFrmMasterSearch("単価", enumMasterSearchType.NumberType, enumMasterSearchOption.RangeOption, enumMasterSearchOption.RangeOption, True, "PRICE", "", "")}, _
+             New clsAdvFrmMasterSearch("単価", enumMasterSearchType.NumberType, enumMasterSearchOption.RangeOption, enumMasterSearchOption.RangeOption, True, "PRICE", "", ""), _
+             New clsAdvFrmMasterSearch("登録日", enumMasterSearchType.DateType, enumMasterSearchOption.NotOption, enumMasterSearchOption.NotOption, True, "REGDATE", "", "")}, _
             False, enumMasterSearchCondition.SearchAnd, enumTableViewType.Table, "M_ITEM", enumDBType.SQLServer, _
             "127.0.0.1", "sa", "", "MASTER", "", True, "", enumRefDBAuthType.AuthSQL)
         plcSearch.Controls.Add(objMaster.mGetSearchTable())

@@ -63,6 +63,7 @@ Public Class FormMasterTests
         Dim strHtml As String = mRender(objPage.Controls(0))
         Assert.Contains("function mOpenMasterRefer(vstrOpenType, vstrKeyCtrlName, vstrDisplayCtrlName, vstrCtrlID)", strHtml)
         Assert.Contains("strPath = strPath + ""?CTRL="" + vstrCtrlID + ""&FORMID="" + ""F+01%26"";", strHtml)
+        Assert.Contains("width = ""800"";", strHtml)
         Assert.Contains("function mClearMasterRefer(vstrKeyCtrlName, vstrDisplayCtrlName)", strHtml)
         Assert.DoesNotContain("alert(", strHtml)
     End Sub
@@ -75,6 +76,11 @@ Public Class FormMasterTests
         Assert.Contains("alert(""フォーム番号の取得でエラーが発生した為、マスタ参照画面を呼び出すことはできません"");", strHtml)
         Assert.Contains("window.attachEvent(""onload"", mOpenMasterRefer);", strHtml)
         Assert.DoesNotContain("AdvFrmMaster.aspx", strHtml)
+    End Sub
+
+    <Fact>
+    Public Sub LeftBCutsAtADoubleByteBoundaryWithinTheBytes()
+        Assert.Equal("あ", clsMethod.LeftB("あいう", 3))
     End Sub
 
     <Fact>

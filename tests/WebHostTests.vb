@@ -9,6 +9,9 @@ Public Class WebHostTests
             Assert.Contains("<table class=""label_all"">", strHtml)
             Assert.Contains("<input name=""btnSearch""", strHtml)
             Assert.Contains("function mInputErrorCheck()", strHtml)
+            ' 検索(POST)：日付にならない値は日付型のメッセージ
+            strHtml = Text.Encoding.UTF8.GetString(New WebClient().UploadValues(objHost.pstrUrl & "AdvFrmMaster.aspx", New Specialized.NameValueCollection From {{"REGDATE4", "2026/13/45"}}))
+            Assert.Contains("2026/13/45を日付型に変換できません", strHtml)
         End Using
     End Sub
 End Class

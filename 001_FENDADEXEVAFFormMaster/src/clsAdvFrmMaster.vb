@@ -609,8 +609,8 @@ Public Class clsAdvFrmMaster
             rintDateGetCount = mGetTotalCount(stWhere, objDataAccessParameter)
 
             'ページ数の設定
-            Dim ldblEndPage As Double = Math.Round( _
-                                    (CType(rintDateGetCount, Double) / Integer.Parse(CStr(vintGetNumber))) + 0.5, 0)
+            Dim ldblEndPage As Double = Math.Ceiling( _
+                                    CType(rintDateGetCount, Double) / Integer.Parse(CStr(vintGetNumber)))
             If ldblEndPage = 0 Then ldblEndPage = 1
             '微調整
             If rintPage > ldblEndPage Then rintPage = CType(ldblEndPage, Integer)
@@ -889,7 +889,7 @@ Public Class clsAdvFrmMaster
                     Select Case vaobjMasterItem(intColumn).penumMasterItemDisplayType
                         Case enumMasterItemDisplayType.None
                         Case enumMasterItemDisplayType.CommaDeliminated
-                            strData = Format(strData, "##,##0.##")
+                            If IsNumeric(strData) Then strData = Format(CDbl(strData), "##,##0.##")
                         Case enumMasterItemDisplayType.yyyyMMddHHmmss
                             ' The date display types go through mAdvDateParse, which throws on
                             ' a value it cannot read, such as the empty string from a DBNull.
@@ -1626,7 +1626,7 @@ Public Class clsAdvFrmMaster
                                     '日付型のため、チェック
                                     Dim lvalWork = Nothing
                                     If Not Date.TryParse(strValue, lvalWork) Then
-                                        Throw New Exception(String.Format("{0}を数値型に変換できません", strValue))
+                                        Throw New Exception(String.Format("{0}を日付型に変換できません", strValue))
                                     End If
                             End Select
                         End If
@@ -1655,7 +1655,7 @@ Public Class clsAdvFrmMaster
                                     '日付型のため、チェック
                                     Dim lvalWork = Nothing
                                     If Not Date.TryParse(strValue, lvalWork) Then
-                                        Throw New Exception(String.Format("{0}を数値型に変換できません", strValue))
+                                        Throw New Exception(String.Format("{0}を日付型に変換できません", strValue))
                                     End If
                             End Select
                         End If
@@ -1680,7 +1680,7 @@ Public Class clsAdvFrmMaster
                                     '日付型のため、チェック
                                     Dim lvalWork = Nothing
                                     If Not Date.TryParse(strValue, lvalWork) Then
-                                        Throw New Exception(String.Format("{0}を数値型に変換できません", strValue))
+                                        Throw New Exception(String.Format("{0}を日付型に変換できません", strValue))
                                     End If
                             End Select
                         End If
@@ -1806,8 +1806,8 @@ Public Class clsAdvFrmMaster
             stScript.AppendLine(vbTab & vbTab & "var blnRet;")
             stScript.AppendLine(vbTab & vbTab & "var width;")
             stScript.AppendLine(vbTab & vbTab & "var height;")
-            stScript.AppendLine(vbTab & vbTab & "width = ""800px"";")
-            stScript.AppendLine(vbTab & vbTab & "height = ""800px"";")
+            stScript.AppendLine(vbTab & vbTab & "width = ""800"";")
+            stScript.AppendLine(vbTab & vbTab & "height = ""800"";")
             stScript.AppendLine(vbTab & vbTab & "mstrMasterReferKey = null;")
             stScript.AppendLine(vbTab & vbTab & "mstrMasterReferDisplay = null;")
             stScript.AppendLine(vbTab & vbTab & "//スタイル")

@@ -295,8 +295,9 @@ Public Class clsMethod
     ''' <summary>
     ''' Cuts strTarget to at most intGetByte Shift_JIS bytes from the left, never ending inside a
     ''' double-byte character. For example, "あいう" is 6 bytes, and LeftB with 3 keeps "あ" plus half
-    ''' of "い". That half decodes to a character other than "い", so the prefix check below drops it
-    ''' and returns "あ". A negative intGetByte makes GetChars throw.
+    ''' of "い". That half decodes to one or more characters other than "い", so the prefix check below
+    ''' cuts the string and shortens it until it fits the bytes, returning "あ". A negative intGetByte
+    ''' makes GetChars throw.
     ''' </summary>
     Public Shared Function LeftB(ByVal strTarget As String, ByVal intGetByte As Integer) As String
         Dim intStrLen As Integer = 0
@@ -330,7 +331,11 @@ Public Class clsMethod
         ' 文字列を変換した結果が別れてはいけない文字の途中で区切れていると
         ' 違う文字になるので1文字戻す
         If Left(strTarget, strWork.Length) <> strWork Then
-            Return Left(strTarget, strWork.Length - 1)
+            strWork = Left(strTarget, strWork.Length - 1)
+            Do While LenB(strWork) > intCutByte
+                strWork = Left(strWork, strWork.Length - 1)
+            Loop
+            Return strWork
         Else
             Return strWork
         End If
