@@ -89,7 +89,7 @@ Public Class MobileGenerationTests
         Assert.Contains(String.Format("<input type=""text"" id=""{0}"" class=""input_str"" runat=""server"" />", objText.pobjCtrl.pstrID), strPage)
         Assert.Contains("<input type=""hidden"" id=""hdnDispDetail2_5"" runat=""server"" />", strPage)
         Assert.Contains("function mOpenCalendar(ctlDate, vstrArea) {" & Environment.NewLine, strPage)
-        Assert.Contains("window.onload = function () { mLoadCalculate(); };" & Environment.NewLine, strPage)
+        Assert.Contains("window.onload = document.onchange = function () { mLoadCalculate(); };" & Environment.NewLine, strPage)
         Assert.Contains("strXml.AppendFormat(""<Title>{0}</Title>"", clsMethod.mGetXmlEncodeString(""""))", strPage)
         Assert.DoesNotContain("txtVFTitle", strPage)
         Assert.DoesNotContain("mLoadFormData(mintJobNo, mstrUserNo, mstrStage, Me, strErr) '", strPage)
