@@ -110,7 +110,7 @@ Public Class MobileGenerationTests
         Dim astrTable As String() = objConfig.paobjDBAssociation.Select(Function(p) String.Format("{0} {1} {2}:{3}", p.pstrTableName, p.penumDBTableType, p.pintBlockIndex, String.Concat(p.paobjItem.Select(
             Function(c) String.Format(" {0}|{1}|{2}|{3}|{4}|{5}", String.Join("/", c.pastrCtrlName), c.pstrColumnName, c.pstrTitleCtrlName, c.pobjFormat.GetType.Name.Substring(12), c.pstrInputStage, c.penumInputType))))).ToArray
         Assert.Equal({"T_TRIP Main 0: txt002|txt002|tdLabel001|Char|S1|MustType txt004|txt004|tdLabel003|Numeric||OptionalType calc005|calc005|tdLabel003|Numeric||OptionalType" &
-                      " chk007|chk007|tdLabel006|Check||OptionalType rdo008001/rdo008002|rdo008|tdLabel006|Normal||OptionalType date009|date009|tdLabel006|Date||OptionalType tal018|tal018||Numeric||OptionalType",
+                      " chk007|chk007|tdLabel006|Check||OptionalType rdo008001/rdo008002|rdo008|tdLabel006|Normal||OptionalType date009|date009|tdLabel006|Date||OptionalType tal018|tal018||Numeric|S1|OptionalType",
                       "T_TRIP_D Detail 2: txtCol011|txtCol011|tdLabelCol010|Numeric|S1|OptionalType txtCol013|txtCol013|tdLabelCol012|Numeric|S1|OptionalType dcalCol015|dcalCol015|tdLabelCol014|Numeric|S1|OptionalType"}, astrTable)
         Dim objText = objConfig.paobjDBAssociation(0).paobjItem(0)
         Assert.Equal(FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserName, CType(objText.pobjFormat.pobjDefaultValue, Mobile.clsAdvDefaultApplicantValue).penumApplyInitialType)

@@ -69,9 +69,10 @@ Partial Public Class clsAdvGenerateMobileMain
                     mAddCtrlColumn(objBlockDB(udtBlock), udtBlock, udtItem.pobjControl(intCtrl), udtItem, objBlockDB, lstCalc)
                 Next
             Next
-            '明細合計はメインテーブルの項目
+            '明細合計はメインテーブルの項目（入力ステージは集計列のもの）
             If udtBlock.penumBlockType = clsDefinition.enumBlockType.DetailBlock AndAlso DirectCast(udtBlock.pobjBlock, Entity.Block.clsBlockDetail).pobjDetailTally IsNot Nothing Then
                 mAddCtrlColumn(objMainDB, udtBlock, DirectCast(udtBlock.pobjBlock, Entity.Block.clsBlockDetail).pobjDetailTally, Nothing, objBlockDB, lstCalc)
+                objMainDB.paobjItem.Last.pstrInputStage = If(mGetControlByKey(DirectCast(udtBlock.pobjBlock, Entity.Block.clsBlockDetail).pstrSumColumn).pobjCtrl.pstrRW, "")
             End If
         Next
 
