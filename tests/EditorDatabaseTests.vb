@@ -150,6 +150,10 @@ Public Class EditorDatabaseTests
         Assert.Equal("経費's申請|1|T4_U1", mRows("select FORM_FormName, FORM_FormType, FORM_TableName from FORM_MST where FORM_FormNum = @p0", "T4U1"))
         Assert.Equal("R1|1;R2|2", mRows("select FORMR_RouteNum, FORMR_Order from FORM_ROUTE where FORMR_FormNum = @p0 order by FORMR_Order", "T4U1"))
         Assert.Equal("1|D1|1;1|D2|1;102|C2|0;3|U1|0", mRows("select FORMU_Attr, FORMU_ObjNum, FORMU_LeaderFlg from FORM_USER where FORMU_FormNum = @p0 order by FORMU_Attr, FORMU_ObjNum", "T4U1"))
+        ' 引数のフォーム番号は番号のないオブジェクトでも、フォームとルートの書換えに使われる
+        objEdit = New clsAdvEditorFormDataEdit With {.mstrFormName = "新", .mstrRouteID = "R3"}
+        Assert.True(objEdit.mUpdateData(strError, "T4U1"), strError)
+        Assert.Equal("新|R3", mRows("select FORM_FormName, FORMR_RouteNum from FORM_MST join FORM_ROUTE on FORMR_FormNum = FORM_FormNum where FORM_FormNum = @p0", "T4U1"))
     End Sub
 
     <Fact>

@@ -29,12 +29,14 @@ Public Class clsAdvEditorFormDataEdit
         Dim strERRID As String
         Dim strError As String
 
-        ' An empty vstrFormID falls back to the form number already held by the object.
+        ' An empty vstrFormID falls back to the form number already held by the object. The chosen
+        ' number becomes the object's, so every statement below uses it.
         If vstrFormID = "" Then
             strFormID = mstrFormID
         Else
             strFormID = vstrFormID
         End If
+        mstrFormID = strFormID
 
         ' With no form number nothing is opened or written, and the fixed message below is
         ' returned as the error.
