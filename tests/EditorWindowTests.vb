@@ -1,8 +1,10 @@
 Imports System.Drawing
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports AdvFormEditor
 Imports AdvFormEditor.Entity.Block
 Imports AdvFormEditor.Entity.Control
+Imports Mobile = FENDADEX.EV.AF.Mobile.Form.Function
 
 ''' <summary>
 ''' The editor's main window and the classes it drives. Each test opens the window, whose Load sets
@@ -115,6 +117,18 @@ Public Class EditorWindowTests
             Dim objText = DirectCast(mLine(1).pobjControl(2).pobjCtrl, clsCtrlTextBox)
             Assert.Equal(FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserName, objText.pobjApplyInitialValue.penumApplyInitialType)
             Assert.Equal("申請者名", objText.pstrInitial)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StageSetOnAnItemReachesTheGeneratedConfig()
+        Using frmMain = mFormWithTextBox()
+            ' the grid sets the item's stage, then raises PropertyValueChanged
+            mLine(1).pstrRight = "S1"
+            GetType(frmAdvEditMain).GetMethod("prgProperty_PropertyValueChanged", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmMain, {Nothing, Nothing})
+            pobjFormController.SetControlID()
+            Dim objConfig = Mobile.clsMethod.mDeSerializeObjectXMLFile(Of Mobile.clsAdvFormDBAccess)(MobileGenerationTests.mGenerate(pobjAdvForm) & ".Form.config")
+            Assert.Equal("S1", objConfig.paobjDBAssociation(0).paobjItem(0).pstrInputStage)
         End Using
     End Sub
 

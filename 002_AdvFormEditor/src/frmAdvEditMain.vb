@@ -73,6 +73,8 @@ Public Class frmAdvEditMain
     End Sub
 
     Private Sub prgProperty_PropertyValueChanged(s As Object, e As PropertyValueChangedEventArgs) Handles prgProperty.PropertyValueChanged
+        '// 項目・明細列の段階と見出しをそのコントロールへ写す
+        If TypeOf mGetSelectEntity() Is clsItemBase Then mSetCtrlRW()
         mReLayout()
     End Sub
 #End Region
