@@ -142,14 +142,18 @@ Public Class MobileGenerationTests
         Assert.Contains("見つかりませんでした", astrMessage(1))
     End Sub
 
-    ''' <summary>
-    ''' Clicks OK in the mobile page dialog for the form number and folder; returns the texts of the message boxes
-    ''' it shows, each answered Yes at once.
-    ''' </summary>
+    ''' <summary>Clicks OK in the mobile page dialog for the form number and folder; returns the texts of the message boxes it shows.</summary>
     Private Shared Function mClickOK(ByVal vstrFormNo As String, ByVal vstrDir As String) As String()
-        Dim lstMessage As New List(Of String)
-        Using objDialog As New frmAdvMobileMain(vstrFormNo, "出張申請"), objTimer As New Timer With {.Interval = 50}
+        Using objDialog As New frmAdvMobileMain(vstrFormNo, "出張申請")
             objDialog.Controls.Find("txtOutDir", True)(0).Text = vstrDir
+            Return mMessages(Sub() GetType(frmAdvMobileMain).GetMethod("cmdOK_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objDialog, {objDialog, EventArgs.Empty}))
+        End Using
+    End Function
+
+    ''' <summary>Runs the action; returns the texts of the message boxes it shows, each answered Yes at once.</summary>
+    Friend Shared Function mMessages(ByVal vobjAction As Action) As String()
+        Dim lstMessage As New List(Of String)
+        Using objTimer As New Timer With {.Interval = 50}
             AddHandler objTimer.Tick, Sub()
                                           Dim objBox As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(p) p.GetType.Name = "MessageBoxForm")
                                           If objBox Is Nothing Then Return
@@ -157,7 +161,7 @@ Public Class MobileGenerationTests
                                           objBox.DialogResult = DialogResult.Yes
                                       End Sub
             objTimer.Start()
-            GetType(frmAdvMobileMain).GetMethod("cmdOK_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objDialog, {objDialog, EventArgs.Empty})
+            vobjAction()
         End Using
         Return lstMessage.ToArray
     End Function
