@@ -1,6 +1,7 @@
 Imports afCommon
 Imports afCommon.AdvCommonDefine
 Imports AdvFormEditor
+Imports System.Windows.Forms
 
 ''' <summary>
 ''' The editor's database classes over SqlClient and the SQL Server stand-in (tests/App.config). Each test uses its own
@@ -110,6 +111,28 @@ Public Class EditorDatabaseTests
         Dim objItem As clsAdvGeneHistory = objList.Cast(Of clsAdvGeneHistory).Single(Function(p) p.pstrFormNo = "T4H1")
         Assert.Equal({"履歴の申請", "T4_NEW", "T4H1.aspx"}, {objItem.pstrFormName, objItem.pstrTable, objItem.pstrFileName})
         Assert.Equal(#6/1/2024 9:30:00 AM#, Date.Parse(objItem.pstrRegDate))
+    End Sub
+
+    <Fact>
+    Public Sub FormRegisteredFromTheWindowIsListedOpenedAndDeleted()
+        mDeleteForm("T10W")
+        mExec("insert into FORM_MST (FORM_FormNum, FORM_FormName) values (@p0, @p1)", "T10W", "窓の申請")
+        Using frmMain As New frmAdvEditMain
+            frmMain.Show()
+            frmMain.Controls.Find("txtFormNo", True)(0).Text = "T10W"
+            pobjFormController.AddBlock(clsDefinition.enumBlockType.LabelBlock)
+            Dim mnuFile = DirectCast(frmMain.MainMenuStrip.Items("mnuFile"), ToolStripMenuItem).DropDownItems
+            ' 登録、一覧、新規作成の後に登録済みのレイアウトを開く
+            Dim astrMessage = MobileGenerationTests.mMessages(Sub() Array.ForEach({"mnuRegist", "mnuRegistList", "mnuNew", "mnuRegistOpen"}, Sub(p) mnuFile(p).PerformClick()))
+            Assert.Equal(2, astrMessage.Length)
+            Assert.Equal(ADV_ERR_CREATE, astrMessage(0))
+            Assert.Contains(vbLf & "T10W　窓の申請　", astrMessage(1))
+            Assert.Equal(clsDefinition.enumBlockType.LabelBlock, pobjAdvForm.pobjBlock(1).penumBlockType)
+            ' 削除の後は開けない
+            astrMessage = MobileGenerationTests.mMessages(Sub() Array.ForEach({"mnuRegistDel", "mnuRegistOpen"}, Sub(p) mnuFile(p).PerformClick()))
+            Assert.Equal({String.Format(ADV_ERR_UPDEDITLOAD, "指定されたフォーム番号のレイアウトファイルは見つかりませんでした")}, astrMessage)
+            Assert.Equal("", mRows("select EDITOR_HISTORY_FormNo from EDITOR_HISTORY_DATA where EDITOR_HISTORY_FormNo = @p0", "T10W"))
+        End Using
     End Sub
 
     <Fact>

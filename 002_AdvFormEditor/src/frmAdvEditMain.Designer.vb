@@ -29,6 +29,9 @@ Partial Class frmAdvEditMain
         Me.mnuSave = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuSep1 = New System.Windows.Forms.ToolStripSeparator
         Me.mnuRegist = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuRegistList = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuRegistOpen = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuRegistDel = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuMobile = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuSep2 = New System.Windows.Forms.ToolStripSeparator
         Me.mnuExit = New System.Windows.Forms.ToolStripMenuItem
@@ -102,11 +105,17 @@ Partial Class frmAdvEditMain
         Me.mnuSave.Text = "名前を付けて保存(&A)..."
         Me.mnuRegist.Name = "mnuRegist"
         Me.mnuRegist.Text = "登録(&R)"
+        Me.mnuRegistList.Name = "mnuRegistList"
+        Me.mnuRegistList.Text = "登録済みフォーム一覧(&L)"
+        Me.mnuRegistOpen.Name = "mnuRegistOpen"
+        Me.mnuRegistOpen.Text = "登録済みフォームを開く(&G)"
+        Me.mnuRegistDel.Name = "mnuRegistDel"
+        Me.mnuRegistDel.Text = "登録の削除(&D)"
         Me.mnuMobile.Name = "mnuMobile"
         Me.mnuMobile.Text = "モバイル用フォーム出力(&M)..."
         Me.mnuExit.Name = "mnuExit"
         Me.mnuExit.Text = "終了(&X)"
-        Me.mnuFile.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuNew, Me.mnuOpen, Me.mnuSave, Me.mnuSep1, Me.mnuRegist, Me.mnuMobile, Me.mnuSep2, Me.mnuExit})
+        Me.mnuFile.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuNew, Me.mnuOpen, Me.mnuSave, Me.mnuSep1, Me.mnuRegist, Me.mnuRegistList, Me.mnuRegistOpen, Me.mnuRegistDel, Me.mnuMobile, Me.mnuSep2, Me.mnuExit})
         Me.mnuFile.Name = "mnuFile"
         Me.mnuFile.Text = "ファイル(&F)"
         Me.mnuUndo.Name = "mnuUndo"
@@ -300,6 +309,9 @@ Partial Class frmAdvEditMain
     Friend WithEvents mnuSave As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuSep1 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents mnuRegist As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuRegistList As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuRegistOpen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuRegistDel As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuMobile As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuSep2 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents mnuExit As System.Windows.Forms.ToolStripMenuItem

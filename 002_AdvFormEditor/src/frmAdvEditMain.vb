@@ -133,6 +133,61 @@ Public Class frmAdvEditMain
     End Sub
 
     ''' <summary>
+    ''' 登録済みフォーム（登録履歴）のフォーム番号を一覧表示する
+    ''' </summary>
+    Private Sub mnuRegistList_Click(sender As Object, e As EventArgs) Handles mnuRegistList.Click
+        Dim strErr As String = ""
+        Dim objList As ArrayList = Nothing
+        Dim objHistory As New clsAdvEditHistoryData
+        If objHistory.mGetFormRegistHistory(objList, strErr) Then
+            basWfs_OKMsg("登録済みフォーム：" & String.Concat(objList.Cast(Of clsAdvGeneHistory).Select(Function(p) vbLf & p.pstrFormNo & "　" & p.pstrFormName & "　" & p.pstrRegDate)))
+        Else
+            basWfs_CommonErrMsg(String.Format(ADV_ERR_UPDEDITLOAD, strErr))
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' フォーム番号の登録済みレイアウト（モバイル用フォーム出力と同じ Regain 1）を開く
+    ''' </summary>
+    Private Sub mnuRegistOpen_Click(sender As Object, e As EventArgs) Handles mnuRegistOpen.Click
+        Dim strErr As String = ""
+        Dim strLayout As String = ""
+        If mCheckFormNo() = False Then Exit Sub
+
+        Try
+            Dim objLayout As New clsAdvEditLayoutRegistData
+            If objLayout.mGetRegistLayoutFile(Me.txtFormNo.Text, 1, strLayout, strErr) = False Then
+                basWfs_CommonErrMsg(String.Format(ADV_ERR_UPDEDITLOAD, strErr))
+                Exit Sub
+            End If
+            pobjAdvForm = clsSerializer.DeSerializeFormXMLString(strLayout)
+            pobjAdvUndo.mUndoNothing()
+            pobjAdvSelect.pSelectCls()
+            mReLayout()
+        Catch ex As Exception
+            basWfs_CommonErrMsg(String.Format(ADV_ERR_UPDEDITLOAD, ex.Message))
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' フォーム番号の登録（レイアウトと登録履歴）を削除する
+    ''' </summary>
+    Private Sub mnuRegistDel_Click(sender As Object, e As EventArgs) Handles mnuRegistDel.Click
+        Dim strErr As String = ""
+        If mCheckFormNo() = False Then Exit Sub
+
+        Dim objLayout As New clsAdvEditLayoutRegistData
+        objLayout.FormNo = Me.txtFormNo.Text
+        Dim objHistory As New clsAdvEditHistoryData
+        objHistory.FormNo = Me.txtFormNo.Text
+        If objLayout.mDeleteLayoutData(strErr) = False Then
+            basWfs_CommonErrMsg(String.Format(ADV_ERR_DELLAYOUT, strErr))
+        ElseIf objHistory.mDeleteFormData(strErr) = False Then
+            basWfs_CommonErrMsg(String.Format(ADV_ERR_DELREGIST, strErr))
+        End If
+    End Sub
+
+    ''' <summary>
     ''' モバイル用フォーム出力。frmAdvMobileMain の Load は編集中のグローバルを作り直すので、閉じた後に戻す。
     ''' </summary>
     Private Sub mnuMobile_Click(sender As Object, e As EventArgs) Handles mnuMobile.Click
