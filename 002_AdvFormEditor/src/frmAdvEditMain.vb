@@ -351,8 +351,11 @@ Public Class frmAdvEditMain
         ElseIf UBound(pobjAdvForm.pobjBlock(pobjAdvSelect.pshtSelctBlock).pobjBlock.pobjLine) < 2 Then
             mNotes(ADV_TEXTNOTES_LDEL)
         Else
-            mEdit(ADV_ERR_LINEDEL, Sub(g) pobjFormController.DeleteLine(clsDefinition.enumLineType.MultiLine, g))
-            pobjAdvSelect.pSelectCls()
+            '// 削除は選択中の行を読むので、選択の解除は削除の後、プロパティの再表示の前
+            mEdit(ADV_ERR_LINEDEL, Sub(g)
+                                       pobjFormController.DeleteLine(clsDefinition.enumLineType.MultiLine, g)
+                                       pobjAdvSelect.pSelectCls()
+                                   End Sub)
         End If
     End Sub
 
@@ -378,11 +381,15 @@ Public Class frmAdvEditMain
         If pobjAdvSelect.pshtSelectCtrl = 0 Then
             mNotes(ADV_TEXTNOTES_CTRLDEL)
         ElseIf pobjAdvSelect.pshtSelctBlockType = clsDefinition.enumBlockType.DetailBlock Then
-            mEdit(ADV_ERR_CTRLDEL, Sub(g) pobjFormController.DeleteDetailCtrl())
-            pobjAdvSelect.pSelectCls()
+            mEdit(ADV_ERR_CTRLDEL, Sub(g)
+                                       pobjFormController.DeleteDetailCtrl()
+                                       pobjAdvSelect.pSelectCls()
+                                   End Sub)
         Else
-            mEdit(ADV_ERR_CTRLDEL, Sub(g) pobjFormController.DeleteMultiLineCtrl())
-            pobjAdvSelect.pSelectCls()
+            mEdit(ADV_ERR_CTRLDEL, Sub(g)
+                                       pobjFormController.DeleteMultiLineCtrl()
+                                       pobjAdvSelect.pSelectCls()
+                                   End Sub)
         End If
     End Sub
 
@@ -406,6 +413,8 @@ Public Class frmAdvEditMain
                 objText.pobjApplyInitialValue = frmInitial.pobjInitialValue
                 objText.pstrInitial = frmInitial.pstrFixInitialValue
                 mReLayout()
+                '// 同じオブジェクトを選び直しても Mono のプロパティは値を読み直さない
+                Me.prgProperty.Refresh()
             End If
         End Using
     End Sub
