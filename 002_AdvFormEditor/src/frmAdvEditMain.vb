@@ -280,8 +280,10 @@ Public Class frmAdvEditMain
     End Sub
 
     Private Sub mnuBlockUp_Click(sender As Object, e As EventArgs) Handles mnuBlockUp.Click
-        If pobjAdvSelect.pshtSelctBlock < 2 Then
+        If pobjAdvSelect.pshtSelctBlock = 0 Then
             mNotes(ADV_TEXTNOTES_BUPSELECT)
+        ElseIf pobjAdvSelect.pshtSelctBlock = 1 Then
+            mNotes(ADV_TEXTNOTES_BUP)
         Else
             mEdit(ADV_ERR_BLOCKUP, Sub(g)
                                        pobjFormController.BlockUp(g)
@@ -291,8 +293,10 @@ Public Class frmAdvEditMain
     End Sub
 
     Private Sub mnuBlockDown_Click(sender As Object, e As EventArgs) Handles mnuBlockDown.Click
-        If pobjAdvSelect.pshtSelctBlock = 0 OrElse pobjAdvSelect.pshtSelctBlock >= pobjAdvBlockLayout.pshtBlockCount Then
+        If pobjAdvSelect.pshtSelctBlock = 0 Then
             mNotes(ADV_TEXTNOTES_BDOWNSELECT)
+        ElseIf pobjAdvSelect.pshtSelctBlock >= pobjAdvBlockLayout.pshtBlockCount Then
+            mNotes(ADV_TEXTNOTES_BDOWN)
         Else
             mEdit(ADV_ERR_BLOCKDOWN, Sub(g)
                                          pobjFormController.BlockDown(g)
@@ -323,8 +327,10 @@ Public Class frmAdvEditMain
     End Sub
 
     Private Sub mnuLineUp_Click(sender As Object, e As EventArgs) Handles mnuLineUp.Click
-        If pobjAdvSelect.pshtSelctBlockType <> clsDefinition.enumBlockType.MultiLineBlock OrElse pobjAdvSelect.pshtSelectLine < 2 Then
+        If pobjAdvSelect.pshtSelctBlockType <> clsDefinition.enumBlockType.MultiLineBlock OrElse pobjAdvSelect.pshtSelectLine = 0 Then
             mNotes(ADV_TEXTNOTES_LUPSELECT)
+        ElseIf pobjAdvSelect.pshtSelectLine = 1 Then
+            mNotes(ADV_TEXTNOTES_LUP)
         Else
             mEdit(ADV_ERR_LINEUP, Sub(g)
                                       pobjFormController.LineUp(clsDefinition.enumLineType.MultiLine, g)
@@ -334,9 +340,10 @@ Public Class frmAdvEditMain
     End Sub
 
     Private Sub mnuLineDown_Click(sender As Object, e As EventArgs) Handles mnuLineDown.Click
-        If pobjAdvSelect.pshtSelctBlockType <> clsDefinition.enumBlockType.MultiLineBlock OrElse pobjAdvSelect.pshtSelectLine = 0 _
-           OrElse pobjAdvSelect.pshtSelectLine >= UBound(pobjAdvForm.pobjBlock(pobjAdvSelect.pshtSelctBlock).pobjBlock.pobjLine) Then
+        If pobjAdvSelect.pshtSelctBlockType <> clsDefinition.enumBlockType.MultiLineBlock OrElse pobjAdvSelect.pshtSelectLine = 0 Then
             mNotes(ADV_TEXTNOTES_LDOWNSELECT)
+        ElseIf pobjAdvSelect.pshtSelectLine >= UBound(pobjAdvForm.pobjBlock(pobjAdvSelect.pshtSelctBlock).pobjBlock.pobjLine) Then
+            mNotes(ADV_TEXTNOTES_LDOWN)
         Else
             mEdit(ADV_ERR_LINEDOWN, Sub(g)
                                         pobjFormController.LineDown(clsDefinition.enumLineType.MultiLine, g)
