@@ -73,6 +73,8 @@ Public Class frmAdvEditMain
     End Sub
 
     Private Sub prgProperty_PropertyValueChanged(s As Object, e As PropertyValueChangedEventArgs) Handles prgProperty.PropertyValueChanged
+        '// 項目・明細列の段階と見出しをそのコントロールへ写す
+        If TypeOf mGetSelectEntity() Is clsItemBase Then mSetCtrlRW()
         mReLayout()
     End Sub
 #End Region
@@ -128,6 +130,61 @@ Public Class frmAdvEditMain
         Catch ex As Exception
             basWfs_CommonErrMsg(ADV_ERR_CREATEERR & vbLf & ex.Message)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' 登録済みフォーム（登録履歴）のフォーム番号を一覧表示する
+    ''' </summary>
+    Private Sub mnuRegistList_Click(sender As Object, e As EventArgs) Handles mnuRegistList.Click
+        Dim strErr As String = ""
+        Dim objList As ArrayList = Nothing
+        Dim objHistory As New clsAdvEditHistoryData
+        If objHistory.mGetFormRegistHistory(objList, strErr) Then
+            basWfs_OKMsg("登録済みフォーム：" & String.Concat(objList.Cast(Of clsAdvGeneHistory).Select(Function(p) vbLf & p.pstrFormNo & "　" & p.pstrFormName & "　" & p.pstrRegDate)))
+        Else
+            basWfs_CommonErrMsg(String.Format(ADV_ERR_UPDEDITLOAD, strErr))
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' フォーム番号の登録済みレイアウト（モバイル用フォーム出力と同じ Regain 1）を開く
+    ''' </summary>
+    Private Sub mnuRegistOpen_Click(sender As Object, e As EventArgs) Handles mnuRegistOpen.Click
+        Dim strErr As String = ""
+        Dim strLayout As String = ""
+        If mCheckFormNo() = False Then Exit Sub
+
+        Try
+            Dim objLayout As New clsAdvEditLayoutRegistData
+            If objLayout.mGetRegistLayoutFile(Me.txtFormNo.Text, 1, strLayout, strErr) = False Then
+                basWfs_CommonErrMsg(String.Format(ADV_ERR_UPDEDITLOAD, strErr))
+                Exit Sub
+            End If
+            pobjAdvForm = clsSerializer.DeSerializeFormXMLString(strLayout)
+            pobjAdvUndo.mUndoNothing()
+            pobjAdvSelect.pSelectCls()
+            mReLayout()
+        Catch ex As Exception
+            basWfs_CommonErrMsg(String.Format(ADV_ERR_UPDEDITLOAD, ex.Message))
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' フォーム番号の登録（レイアウトと登録履歴）を削除する
+    ''' </summary>
+    Private Sub mnuRegistDel_Click(sender As Object, e As EventArgs) Handles mnuRegistDel.Click
+        Dim strErr As String = ""
+        If mCheckFormNo() = False Then Exit Sub
+
+        Dim objLayout As New clsAdvEditLayoutRegistData
+        objLayout.FormNo = Me.txtFormNo.Text
+        Dim objHistory As New clsAdvEditHistoryData
+        objHistory.FormNo = Me.txtFormNo.Text
+        If objLayout.mDeleteLayoutData(strErr) = False Then
+            basWfs_CommonErrMsg(String.Format(ADV_ERR_DELLAYOUT, strErr))
+        ElseIf objHistory.mDeleteFormData(strErr) = False Then
+            basWfs_CommonErrMsg(String.Format(ADV_ERR_DELREGIST, strErr))
+        End If
     End Sub
 
     ''' <summary>
@@ -223,8 +280,10 @@ Public Class frmAdvEditMain
     End Sub
 
     Private Sub mnuBlockUp_Click(sender As Object, e As EventArgs) Handles mnuBlockUp.Click
-        If pobjAdvSelect.pshtSelctBlock < 2 Then
+        If pobjAdvSelect.pshtSelctBlock = 0 Then
             mNotes(ADV_TEXTNOTES_BUPSELECT)
+        ElseIf pobjAdvSelect.pshtSelctBlock = 1 Then
+            mNotes(ADV_TEXTNOTES_BUP)
         Else
             mEdit(ADV_ERR_BLOCKUP, Sub(g)
                                        pobjFormController.BlockUp(g)
@@ -234,8 +293,10 @@ Public Class frmAdvEditMain
     End Sub
 
     Private Sub mnuBlockDown_Click(sender As Object, e As EventArgs) Handles mnuBlockDown.Click
-        If pobjAdvSelect.pshtSelctBlock = 0 OrElse pobjAdvSelect.pshtSelctBlock >= pobjAdvBlockLayout.pshtBlockCount Then
+        If pobjAdvSelect.pshtSelctBlock = 0 Then
             mNotes(ADV_TEXTNOTES_BDOWNSELECT)
+        ElseIf pobjAdvSelect.pshtSelctBlock >= pobjAdvBlockLayout.pshtBlockCount Then
+            mNotes(ADV_TEXTNOTES_BDOWN)
         Else
             mEdit(ADV_ERR_BLOCKDOWN, Sub(g)
                                          pobjFormController.BlockDown(g)
@@ -266,8 +327,10 @@ Public Class frmAdvEditMain
     End Sub
 
     Private Sub mnuLineUp_Click(sender As Object, e As EventArgs) Handles mnuLineUp.Click
-        If pobjAdvSelect.pshtSelctBlockType <> clsDefinition.enumBlockType.MultiLineBlock OrElse pobjAdvSelect.pshtSelectLine < 2 Then
+        If pobjAdvSelect.pshtSelctBlockType <> clsDefinition.enumBlockType.MultiLineBlock OrElse pobjAdvSelect.pshtSelectLine = 0 Then
             mNotes(ADV_TEXTNOTES_LUPSELECT)
+        ElseIf pobjAdvSelect.pshtSelectLine = 1 Then
+            mNotes(ADV_TEXTNOTES_LUP)
         Else
             mEdit(ADV_ERR_LINEUP, Sub(g)
                                       pobjFormController.LineUp(clsDefinition.enumLineType.MultiLine, g)
@@ -277,9 +340,10 @@ Public Class frmAdvEditMain
     End Sub
 
     Private Sub mnuLineDown_Click(sender As Object, e As EventArgs) Handles mnuLineDown.Click
-        If pobjAdvSelect.pshtSelctBlockType <> clsDefinition.enumBlockType.MultiLineBlock OrElse pobjAdvSelect.pshtSelectLine = 0 _
-           OrElse pobjAdvSelect.pshtSelectLine >= UBound(pobjAdvForm.pobjBlock(pobjAdvSelect.pshtSelctBlock).pobjBlock.pobjLine) Then
+        If pobjAdvSelect.pshtSelctBlockType <> clsDefinition.enumBlockType.MultiLineBlock OrElse pobjAdvSelect.pshtSelectLine = 0 Then
             mNotes(ADV_TEXTNOTES_LDOWNSELECT)
+        ElseIf pobjAdvSelect.pshtSelectLine >= UBound(pobjAdvForm.pobjBlock(pobjAdvSelect.pshtSelctBlock).pobjBlock.pobjLine) Then
+            mNotes(ADV_TEXTNOTES_LDOWN)
         Else
             mEdit(ADV_ERR_LINEDOWN, Sub(g)
                                         pobjFormController.LineDown(clsDefinition.enumLineType.MultiLine, g)
@@ -294,8 +358,11 @@ Public Class frmAdvEditMain
         ElseIf UBound(pobjAdvForm.pobjBlock(pobjAdvSelect.pshtSelctBlock).pobjBlock.pobjLine) < 2 Then
             mNotes(ADV_TEXTNOTES_LDEL)
         Else
-            mEdit(ADV_ERR_LINEDEL, Sub(g) pobjFormController.DeleteLine(clsDefinition.enumLineType.MultiLine, g))
-            pobjAdvSelect.pSelectCls()
+            '// 削除は選択中の行を読むので、選択の解除は削除の後、プロパティの再表示の前
+            mEdit(ADV_ERR_LINEDEL, Sub(g)
+                                       pobjFormController.DeleteLine(clsDefinition.enumLineType.MultiLine, g)
+                                       pobjAdvSelect.pSelectCls()
+                                   End Sub)
         End If
     End Sub
 
@@ -321,11 +388,15 @@ Public Class frmAdvEditMain
         If pobjAdvSelect.pshtSelectCtrl = 0 Then
             mNotes(ADV_TEXTNOTES_CTRLDEL)
         ElseIf pobjAdvSelect.pshtSelctBlockType = clsDefinition.enumBlockType.DetailBlock Then
-            mEdit(ADV_ERR_CTRLDEL, Sub(g) pobjFormController.DeleteDetailCtrl())
-            pobjAdvSelect.pSelectCls()
+            mEdit(ADV_ERR_CTRLDEL, Sub(g)
+                                       pobjFormController.DeleteDetailCtrl()
+                                       pobjAdvSelect.pSelectCls()
+                                   End Sub)
         Else
-            mEdit(ADV_ERR_CTRLDEL, Sub(g) pobjFormController.DeleteMultiLineCtrl())
-            pobjAdvSelect.pSelectCls()
+            mEdit(ADV_ERR_CTRLDEL, Sub(g)
+                                       pobjFormController.DeleteMultiLineCtrl()
+                                       pobjAdvSelect.pSelectCls()
+                                   End Sub)
         End If
     End Sub
 
@@ -349,6 +420,8 @@ Public Class frmAdvEditMain
                 objText.pobjApplyInitialValue = frmInitial.pobjInitialValue
                 objText.pstrInitial = frmInitial.pstrFixInitialValue
                 mReLayout()
+                '// 同じオブジェクトを選び直しても Mono のプロパティは値を読み直さない
+                Me.prgProperty.Refresh()
             End If
         End Using
     End Sub
