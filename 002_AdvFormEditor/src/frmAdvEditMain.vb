@@ -81,11 +81,7 @@ Public Class frmAdvEditMain
 
 #Region "ファイル"
     Private Sub mnuNew_Click(sender As Object, e As EventArgs) Handles mnuNew.Click
-        pobjAdvForm = New clsForm
-        pobjAdvForm.pobjStyle = mNewStyle()
-        pobjAdvUndo.mUndoNothing()
-        pobjAdvSelect.pSelectCls()
-        mReLayout()
+        mSetForm(New clsForm With {.pobjStyle = mNewStyle()})
     End Sub
 
     Private Sub mnuOpen_Click(sender As Object, e As EventArgs) Handles mnuOpen.Click
@@ -160,10 +156,7 @@ Public Class frmAdvEditMain
                 basWfs_CommonErrMsg(String.Format(ADV_ERR_UPDEDITLOAD, strErr))
                 Exit Sub
             End If
-            pobjAdvForm = clsSerializer.DeSerializeFormXMLString(strLayout)
-            pobjAdvUndo.mUndoNothing()
-            pobjAdvSelect.pSelectCls()
-            mReLayout()
+            mSetForm(clsSerializer.DeSerializeFormXMLString(strLayout))
         Catch ex As Exception
             basWfs_CommonErrMsg(String.Format(ADV_ERR_UPDEDITLOAD, ex.Message))
         End Try
@@ -489,13 +482,20 @@ Public Class frmAdvEditMain
 
     Private Sub mOpenLayout(ByVal vstrPath As String)
         Try
-            pobjAdvForm = clsSerializer.DeSerializeFormXML(vstrPath)
-            pobjAdvUndo.mUndoNothing()
-            pobjAdvSelect.pSelectCls()
-            mReLayout()
+            mSetForm(clsSerializer.DeSerializeFormXML(vstrPath))
         Catch ex As Exception
             basWfs_CommonErrMsg(ADV_ERR_LOADAFR & vbLf & ex.Message)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' 編集するフォームを差し替える（元に戻す履歴と選択をクリアして再描画）
+    ''' </summary>
+    Private Sub mSetForm(ByVal vobjForm As clsForm)
+        pobjAdvForm = vobjForm
+        pobjAdvUndo.mUndoNothing()
+        pobjAdvSelect.pSelectCls()
+        mReLayout()
     End Sub
 
     ''' <summary>
