@@ -72,6 +72,8 @@ Public Class clsWorkerRequest
     End Sub
 
     Public Overrides Sub SendKnownResponseHeader(ByVal index As Integer, ByVal value As String)
+        ' テキストには ASP.NET が書いたエンコーディングの charset を付ける
+        If index = HeaderContentType AndAlso value.StartsWith("text/") AndAlso Not value.Contains("charset") Then value &= "; charset=" & HttpContext.Current.Response.ContentEncoding.WebName
         SendUnknownResponseHeader(GetKnownResponseHeaderName(index), value)
     End Sub
 
