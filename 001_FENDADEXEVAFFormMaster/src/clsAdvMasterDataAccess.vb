@@ -219,8 +219,11 @@ Public Class clsMethod
             ' FileMode.Create overwrites any existing file at vstrPath.
             Dim objStreamFile As New System.IO.FileStream(vstrPath, System.IO.FileMode.Create)
             Dim objSerializer As New System.Xml.Serialization.XmlSerializer(GetType(T))
-            objSerializer.Serialize(objStreamFile, vobjTarget)
-            objStreamFile.Close()
+            Try
+                objSerializer.Serialize(objStreamFile, vobjTarget)
+            Finally
+                objStreamFile.Close()
+            End Try
             objStreamFile = Nothing
             objSerializer = Nothing
         Catch ex As Exception
@@ -236,8 +239,11 @@ Public Class clsMethod
             ' for writing.
             Dim objStreamFile As New System.IO.FileStream(vstrPath, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite)
             Dim objSerializer As New System.Xml.Serialization.XmlSerializer(GetType(T))
-            mDeSerializeObjectXMLFile = CType(objSerializer.Deserialize(objStreamFile), T)
-            objStreamFile.Close()
+            Try
+                mDeSerializeObjectXMLFile = CType(objSerializer.Deserialize(objStreamFile), T)
+            Finally
+                objStreamFile.Close()
+            End Try
             objStreamFile = Nothing
             objSerializer = Nothing
             Return mDeSerializeObjectXMLFile
