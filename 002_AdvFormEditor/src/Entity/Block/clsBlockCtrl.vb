@@ -242,7 +242,7 @@ Namespace Entity.Block
                 If objBlock Is Nothing Then Continue For
                 Select Case objBlock.penumBlockType
                     Case clsDefinition.enumBlockType.DetailBlock, clsDefinition.enumBlockType.MultiLineBlock
-                        If objBlock.GetLines.Where(Function(p) p Is vobjTargetLine).Any Then
+                        If If(objBlock.GetLines, New clsLineCtrlBase() {}).Where(Function(p) p Is vobjTargetLine).Any Then
                             Return objBlock
                         End If
                 End Select
