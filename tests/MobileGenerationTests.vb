@@ -12,7 +12,7 @@ Imports Mobile = FENDADEX.EV.AF.Mobile.Form.Function
 Public Class MobileGenerationTests
     ''' <summary>
     ''' A form built through the editor's form controller: a line block (a text with the applicant's name; a
-    ''' number, 100 at first, with a calculation; a check box, radio buttons and, if asked, a date, today at first)
+    ''' number, 100 at first, with a calculation; a check box with quotes in its text, radio buttons and, if asked, a date, today at first)
     ''' and a detail block (quantity, price and their subtotal, with a total); the text and the detail block are
     ''' written at stage S1; control IDs and columns numbered in order.
     ''' </summary>
@@ -50,6 +50,7 @@ Public Class MobileGenerationTests
         CType(aobjLine2(2).pobjCtrl, clsCtrlTextBox).pshtGenre = clsDefinition.enumTextBoxType.Number
         CType(aobjLine2(2).pobjCtrl, clsCtrlTextBox).pstrInitial = "100"
         If vblnDate Then CType(objLines(3).pobjItem(1).pobjControl(4).pobjCtrl, clsCtrlDate).pshtInitial = 1
+        CType(objLines(3).pobjItem(1).pobjControl(2).pobjCtrl, clsCtrlCheck).pstrPreFixBack = """至急"" & 本日"
         CType(aobjLine2(3).pobjCtrl, clsCtrlCalc).pstrCalcMethod = {"<" & aobjLine2(2).pstrCtrlKeyID & ">*", "1.1"}
         CType(objLines(1).pobjItem(1).pobjControl(2).pobjCtrl, clsCtrlTextBox).pobjApplyInitialValue = New [Property].clsTextBoxInitialValue(
             FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyInitialType.UserName, FENDADEX.EV.AF.Form.Master.clsWFSystemDataAccess.enumApplyAgentType.Applicant,

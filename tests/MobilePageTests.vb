@@ -71,6 +71,7 @@ Public Class MobilePageTests
         Assert.Contains("function mCalculatecalc005Account()", strHtml)
         Assert.Contains("function mLoadCalculate()", strHtml)
         Assert.Contains("name=""cmdSave""", strHtml)
+        Assert.Equal("&quot;至急&quot; &amp; 本日", mInput(strHtml, "chk007"))
         ' ステージなしは読取専用で保存なし
         strHtml = mGet("JobNum=1&UserNum=U1")
         Assert.Equal({"京都出張 read-only", "<div id=""divMessage""></div>"}, {mInput(strHtml, "txt002"), Regex.Match(strHtml, "<div id=""divMessage"">.*?</div>").Value})

@@ -154,7 +154,7 @@ Namespace Entity.Control
                 ' pstrPreFixBack serves both as the submitted value of the checkbox and, on the
                 ' next line, as its visible label. Changing the suffix text therefore changes the
                 ' posted value too.
-                stbControl.AppendLine(vstrTab & String.Format("<span style=""white-space:nowrap"" ><input type=""checkbox"" id=""{0}"" value=""{1}"" runat=""server""/>", strControlIDName, pstrPreFixBack))
+                stbControl.AppendLine(vstrTab & String.Format("<span style=""white-space:nowrap"" ><input type=""checkbox"" id=""{0}"" value=""{1}"" runat=""server""/>", strControlIDName, pstrPreFixBack.Replace("&", "&amp;").Replace("""", "&quot;")))
                 ' The label's "for" matches the checkbox ID, so tapping the text toggles the box.
                 ' The span's nowrap style keeps the box and the text on one line.
                 stbControl.AppendLine(vstrTab & String.Format("<label for=""{0}"" >{1}&nbsp;</label></span>", strControlIDName, clsMethodMobile.mGetHTMLEncodeScript(pstrPreFixBack)))
@@ -797,7 +797,7 @@ Namespace Entity.Control
                     ' options.
                     If pstrValue IsNot Nothing Then
                         For Each varCandidate In pstrValue
-                            stbControl.AppendLine(vstrTab & vbTab & String.Format("<option value=""{0}"">{1}</option>", varCandidate, varCandidate))
+                            stbControl.AppendLine(vstrTab & vbTab & String.Format("<option value=""{0}"">{1}</option>", varCandidate.Replace("&", "&amp;").Replace("""", "&quot;"), varCandidate))
                         Next
                     End If
                 End If
