@@ -874,7 +874,7 @@ Namespace Entity.Control
                     Call Me.mSetDBTableColumnInfo(Nothing, Nothing, Nothing, -1)
                 End If
 
-                Return CInt(Me._pintSubColumnSize.ToString)
+                Return Me._pintSubColumnSize
             End Get
             Set(ByVal value As Integer?)
                 Me._pintSubColumnSize = value
