@@ -78,7 +78,7 @@ Partial Public Class clsCtrlRadioGroup
                     strOut.AppendLine(vstrTab & "<br/>")
                 End If
                 ' nowrap keeps each button on the same line as its label.
-                strOut.AppendLine(vstrTab & String.Format("<span style=""white-space:nowrap"" ><input type=""radio"" name=""{0}"" id=""{1}"" value=""{2}"" runat=""server""/>", strName, strRadioID, strValue))
+                strOut.AppendLine(vstrTab & String.Format("<span style=""white-space:nowrap"" ><input type=""radio"" name=""{0}"" id=""{1}"" value=""{2}"" runat=""server""/>", strName, strRadioID, strValue.Replace("&", "&amp;").Replace("""", "&quot;")))
                 strOut.AppendLine(vstrTab & String.Format("<label for=""{0}"">{1}&nbsp;</label></span>", strRadioID, clsMethodMobile.mGetHTMLEncodeScript(strValue)))
             Next
 
