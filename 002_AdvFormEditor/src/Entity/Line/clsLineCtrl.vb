@@ -351,7 +351,7 @@ Namespace Entity.Line
                     Select Case objLine.penumLineType
                         Case clsDefinition.enumLineType.MultiLine, clsDefinition.enumLineType.DetailColumn
 
-                            If objLine.GetItems.Where(Function(item) item Is vobjTargetItem).Any Then
+                            If objLine.GetItems IsNot Nothing AndAlso objLine.GetItems.Where(Function(item) item Is vobjTargetItem).Any Then
                                 Return objLine
                             End If
                     End Select
@@ -408,7 +408,7 @@ Namespace Entity.Line
                     If pobjItem(intChIndex).penumType = clsDefinition.enumLineType.MultiLine Then
                         objItemBase = CType(pobjItem(intChIndex), clsMultiLine)
 
-                        sbHTML.Append(objItemBase.GetHTMLLayoutItem(vbTab, vblnPreview))
+                        sbHTML.Append(objItemBase.GetHTMLLayoutItem(vstrTab & vbTab, vblnPreview))
                     End If
                 Next intChIndex
 
