@@ -28,9 +28,11 @@ Public Class clsSerializer
         Dim objFile As New System.IO.FileStream(vstrPath, System.IO.FileMode.Create)
         Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(clsForm))
 
-        serializer.Serialize(objFile, vobjForm)
-
-        objFile.Close()
+        Try
+            serializer.Serialize(objFile, vobjForm)
+        Finally
+            objFile.Close()
+        End Try
 
         objFile = Nothing
         serializer = Nothing
@@ -48,20 +50,26 @@ Public Class clsSerializer
         Dim objFile As New System.IO.FileStream(strPath, System.IO.FileMode.Create)
         Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(clsForm))
 
-        serializer.Serialize(objFile, vobjForm)
-
-        objFile.Close()
+        Try
+            serializer.Serialize(objFile, vobjForm)
+        Finally
+            objFile.Close()
+        End Try
 
         objFile = Nothing
         serializer = Nothing
 
         objFile = New System.IO.FileStream(strPath, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite)
-        Dim sha1 As _
-            New System.Security.Cryptography.SHA1CryptoServiceProvider()
-        Dim hash() As Byte = sha1.ComputeHash(objFile)
+        Dim hash() As Byte
+        Try
+            Dim sha1 As _
+                New System.Security.Cryptography.SHA1CryptoServiceProvider()
+            hash = sha1.ComputeHash(objFile)
+        Finally
+            objFile.Close()
+        End Try
         Dim strHash As String = BitConverter.ToString(hash).ToLower() _
             .Replace("-", "")
-        objFile.Close()
 
         Try
             'ハッシュファイル削除
@@ -246,8 +254,11 @@ Public Class clsSerializer
         Dim objForm As clsForm
         Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(clsForm))
 
-        objForm = serializer.Deserialize(objFile)
-        objFile.Close()
+        Try
+            objForm = serializer.Deserialize(objFile)
+        Finally
+            objFile.Close()
+        End Try
 
         objFile = Nothing
         serializer = Nothing
@@ -267,8 +278,11 @@ Public Class clsSerializer
         Dim objFormLayout As clsAdvBlockLayout
         Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(clsAdvBlockLayout))
 
-        objFormLayout = serializer.Deserialize(objFile)
-        objFile.Close()
+        Try
+            objFormLayout = serializer.Deserialize(objFile)
+        Finally
+            objFile.Close()
+        End Try
 
         objFile = Nothing
         serializer = Nothing
@@ -371,8 +385,11 @@ Public Class clsSerializer
         Dim objForm As ArrayList
         Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(ArrayList))
 
-        objForm = serializer.Deserialize(objFile)
-        objFile.Close()
+        Try
+            objForm = serializer.Deserialize(objFile)
+        Finally
+            objFile.Close()
+        End Try
 
         objFile = Nothing
         serializer = Nothing
@@ -621,8 +638,12 @@ Public Class clsSerializer
 
         Dim objFrmStream As New FileStream(vstrPath, FileMode.Open)
         Dim objBinaryFormatter As New BinaryFormatter
-        Dim retObject As T = CType(objBinaryFormatter.Deserialize(objFrmStream), T)
-        objFrmStream.Close()
+        Dim retObject As T
+        Try
+            retObject = CType(objBinaryFormatter.Deserialize(objFrmStream), T)
+        Finally
+            objFrmStream.Close()
+        End Try
 
         Return retObject
     End Function
