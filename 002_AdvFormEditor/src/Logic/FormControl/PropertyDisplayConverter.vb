@@ -38,7 +38,7 @@ Public Class PropertyDisplayConverter
             newProps.Add(New PropertyDisplayPropertyDescriptor(prop))
         Next
         'ソートを行う。
-        newProps.Sort()
+        newProps = newProps.Sort()
         Return newProps
     End Function
 
