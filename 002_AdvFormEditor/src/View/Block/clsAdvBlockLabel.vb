@@ -401,14 +401,15 @@ Namespace View.Block
 
       '表示するテキストの内容は？
       shtText = formGraphics.MeasureString(objEntBlockLabel.pstrText, lblFont)
+      lblFont.Dispose()
       '現在の幅と文字幅で大きい方を採用する
       shtWidth = CShort(shtText.Width + 2)
-      ' Takes the measured width when it is at least the current width or above 790; in every
-      ' other case the width becomes 790. Current 100, text 150 gives 150. Current 300, text 150
-      ' gives 790. Text 900 gives 900.
-      If Me.pshtWidth <= shtWidth Or shtWidth > 790 Then
+      ' Takes the measured width when it is at least the current width and at most 790; text
+      ' above 790 gives 790, otherwise the current width stays. Current 100, text 150 gives 150.
+      ' Current 300, text 150 gives 300. Text 900 gives 790.
+      If Me.pshtWidth <= shtWidth And shtWidth <= 790 Then
         Me.pshtWidth = shtWidth
-      Else
+      ElseIf shtWidth > 790 Then
         'ラベルの最大幅は全体幅（790）とし、全体幅を超える場合最大幅に抑える 2010.03.23
         Me.pshtWidth = 790
       End If
@@ -479,11 +480,14 @@ Namespace View.Block
 
       '表示するテキストの内容は？
       shtText = formGraphics.MeasureString(objEntBlockLabel.pstrText, lblFont)
+      lblFont.Dispose()
       '現在の幅と文字幅で大きい方を採用する
       shtWidth = CShort(shtText.Width + 2)
       ' The same width rule as the single-argument overload, with the result kept local.
-      If Not (Me.pshtWidth <= shtWidth Or shtWidth > 790) Then
+      If shtWidth > 790 Then
         shtWidth = 790
+      ElseIf Me.pshtWidth > shtWidth Then
+        shtWidth = Me.pshtWidth
       End If
 
       ' The 2 adds margin to the measured size. CShort rounds, so 130.6 becomes 133.
