@@ -584,7 +584,7 @@ Public Class clsAdvBlockMultiLine
                     If shtCntI = shtCntL Then
                         shtMultiLineQNum = CType(shtMultiLineQNum + shtItemC(shtCntI) + shtItemD(shtCntL, shtCntI), Short)
                     Else
-                        shtMultiLineQNum = CType(shtMultiLineQNum + shtItemC(shtCntL), Short)
+                        shtMultiLineQNum = CType(shtMultiLineQNum + shtItemC(shtCntI) + shtItemD(shtCntL, shtCntI), Short)
                     End If
                 Next shtCntI
                 ' The last input of each row takes whatever width is left.
@@ -599,7 +599,7 @@ Public Class clsAdvBlockMultiLine
             Me.pshtWidth = shtLineWidth
         Else
             pLayout = True
-            rshtWidth = CType(Me.pshtWidth - shtLineWidth, Short)
+            rshtWidth = CType(shtLineWidth - Me.pshtWidth, Short)
             Me.pshtWidth = shtLineWidth
         End If
 
