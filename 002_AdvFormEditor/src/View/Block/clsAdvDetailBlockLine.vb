@@ -345,6 +345,7 @@ Namespace View.Block
                     vArgs.Graphics.DrawString(tlrEntBlock.pstrPrefixBack, thisFont, objForeColor, rsfSumTitle, objStf2)
                 End If
 
+                objWhite.Dispose()
                 objForeColor.Dispose()
                 objStf.Dispose()
                 objStf2.Dispose()
