@@ -141,8 +141,19 @@ Public Class clsAdvCalcTextCtrl
 
         objPenBorder = New SolidBrush(Color.White)
 
-        ' objFontStyle still holds its default value, Regular, here; this method never reads the
-        ' decoration setting. A style value of "指定なし" falls back to the listed face and to size
+        Select Case basAdvEditCommon.pobjAdvForm.pobjStyle.pstrCtrlFontDecoration.ToLower
+            Case "bold"
+                objFontStyle = FontStyle.Bold
+            Case "underline"
+                objFontStyle = FontStyle.Underline
+            Case "italic"
+                objFontStyle = FontStyle.Italic
+            Case Else
+                objFontStyle = FontStyle.Regular
+        End Select
+
+        ' objFontStyle follows the decoration setting, as in pGetLayout. A style value of
+        ' "指定なし" falls back to the listed face and to size
         ' 12. The size string must convert to Single or the conversion throws. Sizes are in
         ' pixels.
         objFontFore = New Font(IIf(Not basAdvEditCommon.pobjAdvForm.pobjStyle.pstrCtrlFontFace = "指定なし", basAdvEditCommon.pobjAdvForm.pobjStyle.pstrCtrlFontFace, "ＭＳ Ｐゴシック").ToString(), _
@@ -150,7 +161,7 @@ Public Class clsAdvCalcTextCtrl
                             objFontStyle, GraphicsUnit.Pixel)
 
         ' The placeholder font is always 12 pixels, whatever size the style sets.
-        objFontBack = New Font(basAdvEditCommon.pobjAdvForm.pobjStyle.pstrCtrlFontFace, _
+        objFontBack = New Font(IIf(Not basAdvEditCommon.pobjAdvForm.pobjStyle.pstrCtrlFontFace = "指定なし", basAdvEditCommon.pobjAdvForm.pobjStyle.pstrCtrlFontFace, "ＭＳ Ｐゴシック").ToString(), _
                             CType("12", Single), _
                             objFontStyle, GraphicsUnit.Pixel)
 
