@@ -159,7 +159,10 @@ Public Class clsAdvCheckBoxCtrl
             objBack = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("AdvFormEditor.AdvEdit_CheckOff.bmp")
         End If
         ' The image is offset 2 pixels right and 3 pixels down from the control origin.
-        vArgs.Graphics.DrawImage(Image.FromStream(objBack), Me.pshtX + cshtInterval * 2, Me.pshtY + cshtInterval * 3)
+        Using objImage As Image = Image.FromStream(objBack)
+            vArgs.Graphics.DrawImage(objImage, Me.pshtX + cshtInterval * 2, Me.pshtY + cshtInterval * 3)
+        End Using
+        objBack.Dispose()
 
         Dim objFontFore As Font
         Dim objFontStyle As FontStyle
@@ -175,7 +178,7 @@ Public Class clsAdvCheckBoxCtrl
         ' 基準点より数ピクセル移動した場所にラベル文字位置を設定する
         rectEdit.X = Me.pshtX + cshtImageWidth + (cshtInterval * 3)
         rectEdit.Y = Me.pshtY
-        rectEdit.Width = Me.pshtWidth - cshtImageWidth - cshtInterval * 2
+        rectEdit.Width = Me.pshtWidth - cshtImageWidth
         rectEdit.Height = Me.pshtHeight - cshtInterval
 
         '------------------------------------------------------------------------------------------------
