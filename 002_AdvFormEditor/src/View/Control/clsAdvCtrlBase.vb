@@ -282,6 +282,7 @@ XmlInclude(GetType(clsAdvDetailTextCtrl))>
             Me._pshtX = vshtX
             Me._pshtY = vshtY
             Me._pshtWidth = vshtWidth
+            Me._pshtHeight = vshtHeight
         End Sub
 
 #Region " 所持位置の取得 "
@@ -366,17 +367,17 @@ XmlInclude(GetType(clsAdvDetailTextCtrl))>
             l_ary_obj_blocks = l_obj_block_layout.pobjBlock
             For lin_block As Integer = 1 To l_ary_obj_blocks.Count - 1
                 Dim l_obj_block As clsAdvBlockCtrl = l_obj_block_layout.pobjBlock(lin_block)
-                If l_obj_block Is Nothing = False Then
+                If l_obj_block Is Nothing = False AndAlso l_obj_block.pobjBlock Is Nothing = False AndAlso l_obj_block.pobjBlock.pobjCtrl Is Nothing = False Then
                     For lin_line As Integer = 1 To l_obj_block.pobjBlock.pobjCtrl.Count - 1
                         Dim l_obj_line As clsAdvLineCtrlBase = l_obj_block.pobjBlock.pobjCtrl(lin_line)
                         If l_obj_line Is Nothing = False AndAlso l_obj_line.pobjCtrl Is Nothing = False Then
                             For lin_item As Integer = 1 To l_obj_line.pobjCtrl.Count - 1
                                 Dim l_obj_item As clsAdvItemCtrlBase = l_obj_line.pobjCtrl(lin_item)
-                                If l_obj_item Is Nothing = False Then
+                                If l_obj_item Is Nothing = False AndAlso l_obj_item.pobjCtrl Is Nothing = False Then
                                     ' Any hit here fills all four cached numbers, the same as the
                                     ' block search does.
                                     For lin_cntrol As Integer = 1 To l_obj_item.pobjCtrl.Count - 1
-                                        If l_obj_item.pobjCtrl(lin_cntrol) Is Me Then
+                                        If l_obj_item.pobjCtrl(lin_cntrol) Is Nothing = False AndAlso l_obj_item.pobjCtrl(lin_cntrol).pobjCtrl Is Me Then
                                             Me._pintBlockNumber = lin_block
                                             Me._pintLineNumber = lin_line
                                             Me._pintItemNumber = lin_item
@@ -413,12 +414,12 @@ XmlInclude(GetType(clsAdvDetailTextCtrl))>
                 If l_obj_block Is Nothing = False Then
                     For lin_line As Integer = 1 To l_obj_block.pobjBlock.pobjCtrl.Count - 1
                         Dim l_obj_line As clsAdvLineCtrlBase = l_obj_block.pobjBlock.pobjCtrl(lin_line)
-                        If l_obj_line Is Nothing = False Then
+                        If l_obj_line Is Nothing = False AndAlso l_obj_line.pobjCtrl Is Nothing = False Then
                             For lin_item As Integer = 1 To l_obj_line.pobjCtrl.Count - 1
                                 Dim l_obj_item As clsAdvItemCtrlBase = l_obj_line.pobjCtrl(lin_item)
-                                If l_obj_item Is Nothing = False Then
+                                If l_obj_item Is Nothing = False AndAlso l_obj_item.pobjCtrl Is Nothing = False Then
                                     For lin_cntrol As Integer = 1 To l_obj_item.pobjCtrl.Count - 1
-                                        If l_obj_item.pobjCtrl(lin_cntrol) Is Me Then
+                                        If l_obj_item.pobjCtrl(lin_cntrol) Is Nothing = False AndAlso l_obj_item.pobjCtrl(lin_cntrol).pobjCtrl Is Me Then
                                             Me._pintBlockNumber = lin_block
                                             Me._pintLineNumber = lin_line
                                             Me._pintItemNumber = lin_item
