@@ -333,8 +333,10 @@ Public Class clsAdvDateTextCtrl
         objRect.Width = objRectButton.Width
         objRect.Height = objRectButton.Height
 
-        ' This brush is created inline and is not among the objects released below.
-        vArgs.Graphics.DrawString("参照", objFontNormal, New SolidBrush(SystemColors.ControlText), objRect, objStrFormatNormal)
+        ' This brush is released at the end of the Using block.
+        Using objBrushText As New SolidBrush(SystemColors.ControlText)
+            vArgs.Graphics.DrawString("参照", objFontNormal, objBrushText, objRect, objStrFormatNormal)
+        End Using
 
         '後固定文字列
         If Not objDrp.pstrPreFixBack = "" Then
@@ -366,7 +368,7 @@ Public Class clsAdvDateTextCtrl
         objPen2.Dispose()
         objPen3.Dispose()
         objPen4.Dispose()
-        objPen1.Dispose()
+        objBrushBody.Dispose()
 
     End Sub
 
