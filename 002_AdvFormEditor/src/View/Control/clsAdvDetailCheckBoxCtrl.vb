@@ -195,9 +195,11 @@ Namespace View.Control
             For intCnt = 1 To pshtLineNum
 
                 ' チェックボックスの描画
-                vArgs.Graphics.DrawImage(System.Drawing.Image.FromStream(objOptStrm), _
-                    Me.pshtX + intGapX * 2, _
-                    Me.pshtY + intGapX * 3 + (pshtHeight + 4) * (intCnt - 1))
+                Using objChkImg As System.Drawing.Image = System.Drawing.Image.FromStream(objOptStrm)
+                    vArgs.Graphics.DrawImage(objChkImg, _
+                        Me.pshtX + intGapX * 2, _
+                        Me.pshtY + intGapX * 3 + (pshtHeight + 4) * (intCnt - 1))
+                End Using
 
                 'コントロールの見出し表示
                 objItemX.X = CType(Me.pshtX + intGapY + intGapX * 3, Short)
@@ -220,6 +222,9 @@ Namespace View.Control
                 ' width on entry; later rows and hit tests use the new width.
                 pshtWidth = 24 + objSzX.Width + 1
             Next
+            If objOptStrm IsNot Nothing Then
+                objOptStrm.Dispose()
+            End If
             brush.Dispose()
             objStrFmt.Dispose()
             FontX.Dispose()
