@@ -191,7 +191,10 @@ Namespace View.Control
                 ' The image is read from the embedded resource on every row. If that name is not
                 ' in the assembly, the stream is Nothing and Image.FromStream throws.
                 objImage = objName.GetManifestResourceStream("AdvFormEditor.AdvDropDown.bmp")
-                vArgs.Graphics.DrawImage(System.Drawing.Image.FromStream(objImage), rectBtn)
+                Using objBtnImage As System.Drawing.Image = System.Drawing.Image.FromStream(objImage)
+                    vArgs.Graphics.DrawImage(objBtnImage, rectBtn)
+                End Using
+                objImage.Dispose()
 
                 If objDropCtrl.pstrPreFixBack <> "" Then
                     rctText.X = pshtX + shtPreforeWidth + rectCell.Width + shtLineWidth
@@ -207,8 +210,7 @@ Namespace View.Control
             fntNomal.Dispose()
             objBrushBack.Dispose()
             objPenCell.Dispose()
-            objBrushBack.Dispose()
-            objPenCell.Dispose()
+            objBrushCell.Dispose()
         End Sub
 
         ''' <summary>
