@@ -281,6 +281,7 @@ Namespace View.Control
                 pobjBrushButton = New SolidBrush(SystemColors.Control)
                 ' back color
                 vArgs.Graphics.FillRectangle(pobjBrushButton, pobjRectButton)
+                pobjBrushButton.Dispose()
 
                 ' These lines draw a raised bevel: light top and left edges, a dark inner line one
                 ' pen width inside the bottom and right, and the darkest outer bottom and right
@@ -297,7 +298,7 @@ Namespace View.Control
                 pobjPoints.Width = pobjRectButton.Width
                 pobjPoints.Height = pobjRectButton.Height
                 ' フォントの色を黒にする
-                vArgs.Graphics.DrawString(pobjCtrl.pstrReferButton, drawFont, New SolidBrush(SystemColors.ControlText), pobjPoints, myStringFormat)
+                vArgs.Graphics.DrawString(pobjCtrl.pstrReferButton, drawFont, SystemBrushes.ControlText, pobjPoints, myStringFormat)
 
 
                 ' pobjRectButton is reused for the clear button, placed 6 px after the reference
@@ -310,6 +311,7 @@ Namespace View.Control
 
                 pobjBrushButton = New SolidBrush(SystemColors.Control)
                 vArgs.Graphics.FillRectangle(pobjBrushButton, pobjRectButton)
+                pobjBrushButton.Dispose()
 
                 vArgs.Graphics.DrawLine(pobjPenLiteLight, pobjRectButton.X, pobjRectButton.Y, pobjRectButton.X + pobjRectButton.Width, pobjRectButton.Y)
                 vArgs.Graphics.DrawLine(pobjPenLiteLight, pobjRectButton.X, pobjRectButton.Y, pobjRectButton.X, pobjRectButton.Y + pobjRectButton.Height)
@@ -323,7 +325,7 @@ Namespace View.Control
                 pobjPoints.Width = pobjRectButton.Width
                 pobjPoints.Height = pobjRectButton.Height
                 ' フォントの色を黒にする
-                vArgs.Graphics.DrawString("クリア", drawFont, New SolidBrush(SystemColors.ControlText), pobjPoints, myStringFormat)
+                vArgs.Graphics.DrawString("クリア", drawFont, SystemBrushes.ControlText, pobjPoints, myStringFormat)
 
                 pobjRect.Y = pshtY + pshtHeight
 
@@ -439,6 +441,7 @@ Namespace View.Control
             ' pintCtrlWidth is the input box width. The 6-px gaps here match the gaps pPaint
             ' leaves between the box and the buttons.
             pshtWidth = pshtWidth + pobjCtrl.pintCtrlWidth + 6 + shtButtonWidth
+            pobjButtonFont.Dispose()
 
             pobjButtonFont = New Font(FontFamily.GenericSerif, _
                 FONT_SIZE, pobjFontStyle, GraphicsUnit.Pixel)
@@ -457,6 +460,7 @@ Namespace View.Control
             End If
 
             pobjFont.Dispose()
+            pobjButtonFont.Dispose()
             ' Adds a fixed margin of pintLength * 8 = 8 px.
             rshtWidth = CShort(pshtWidth + (pintLength * 8))
         End Sub
