@@ -226,6 +226,10 @@ Namespace View.Control
             drawBrush.Dispose()
             drawFormat.Dispose()
             drawFont.Dispose()
+            drawIcon.Dispose()
+            drawIconOff.Dispose()
+            imgIcon.Dispose()
+            imgIconOff.Dispose()
 
         End Sub
         Public Overrides Sub pCopy(ByRef objFrom As clsAdvCtrlBase)
