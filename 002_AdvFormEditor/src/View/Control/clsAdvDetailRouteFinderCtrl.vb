@@ -255,6 +255,7 @@ Namespace View.Control
 				Dim buttonbrush As New SolidBrush(SystemColors.Control)
 
 				vArgs.Graphics.FillRectangle(buttonbrush, rect)
+				buttonbrush.Dispose()
 				'ハイライト
 				vArgs.Graphics.DrawLine(objLtBdrBorder, rect.X, rect.Y, rect.X + rect.Width, rect.Y)
 
@@ -275,7 +276,9 @@ Namespace View.Control
 				rectF.Width = rect.Width
 				rectF.Height = rect.Height
 
-				vArgs.Graphics.DrawString(objCtrlRouteFinder.pstrButton, fontBtn, New SolidBrush(SystemColors.ControlText), rectF, StrFrmt)
+				Using captionBrush As New SolidBrush(SystemColors.ControlText)
+					vArgs.Graphics.DrawString(objCtrlRouteFinder.pstrButton, fontBtn, captionBrush, rectF, StrFrmt)
+				End Using
 
 				rectText.Y = CShort(Me.pshtY + pshtHeight)
 
@@ -381,6 +384,7 @@ Namespace View.Control
 			Dim oSizeBtn As SizeF = formGraphics.MeasureString(objCtrlRouteFinder.pstrButton, font)
 			Dim sngBtnWidth As Short
 			sngBtnWidth = CShort(oSizeBtn.Width + 6)
+			font.Dispose()
 
 			' The text box is counted at a fixed 100 pixels, plus the 6-pixel gap and the button
 			' at its caption width plus 6. For example, front label 30, caption 34 and back label
