@@ -295,8 +295,11 @@ Public Class clsAdvDropDownCtrl
 		' The name must match the embedded resource name exactly. If it does not,
 		' GetManifestResourceStream returns Nothing and Image.FromStream throws.
 		Dim objStr As Stream = objAssem.GetManifestResourceStream("AdvFormEditor.AdvDropDown.bmp")
+		Dim objImg As Image = Image.FromStream(objStr)
 
-		vArgs.Graphics.DrawImage(Image.FromStream(objStr), objRectButton)
+		vArgs.Graphics.DrawImage(objImg, objRectButton)
+		objImg.Dispose()
+		objStr.Dispose()
 
 		'後固定文字列
 		If Not objDrp.pstrPreFixBack = "" Then
@@ -328,8 +331,7 @@ Public Class clsAdvDropDownCtrl
 		objBrushFrame.Dispose()
 		' ペンの削除
 		objPen1.Dispose()
-		objBrushFrame.Dispose()
-		objPen1.Dispose()
+		objBrushBody.Dispose()
 
 	End Sub
 
@@ -480,7 +482,7 @@ Public Class clsAdvDropDownCtrl
 		rshtWidth = shtWidth + (shtStrWidth * 6)
 
 		' This overwrites the width left by the last pPaint, and the next paint sets it again.
-		Me.pshtWidth = shtStrSize + shtPreFixFore + shtPreFixBack + (shtStrWidth * 2)
+		Me.pshtWidth = shtStrSize + shtPreFixFore + shtPreFixBack + pshtHeight - (shtStrWidth * 4) + (shtStrWidth * 2)
 
 	End Sub
 
