@@ -270,11 +270,12 @@ Namespace View.Control
             vArgs.Graphics.DrawString(
                 objCtrlMasterRefer.pstrReferButton,
                 objFontBTN,
-                New SolidBrush(System.Drawing.SystemColors.ControlText),
+                System.Drawing.SystemBrushes.ControlText,
                 rtf,
                 objFmtBtn)
 
             'ボタン背景色 Control
+            objBrushButtonBack.Dispose()
             objBrushButtonBack = New SolidBrush(System.Drawing.SystemColors.Control)
 
             ' ctrlRar still holds the lookup button, so the clear button's X is that button's
@@ -305,7 +306,7 @@ Namespace View.Control
             vArgs.Graphics.DrawString(
                 "クリア",
                 objFontBTN,
-                New SolidBrush(System.Drawing.SystemColors.ControlText),
+                System.Drawing.SystemBrushes.ControlText,
                 rtf,
                 objFmtBtn)
 
@@ -334,6 +335,7 @@ Namespace View.Control
 
             objBrushButtonBack.Dispose()
             objBrushBack.Dispose()
+            objBrushFore.Dispose()
             objPenHilight.Dispose()
             objPenLight.Dispose()
             objPenDark.Dispose()
@@ -437,6 +439,7 @@ Namespace View.Control
             ' = 139.
             shtMargin = CShort(shtMargin + objCtrlMasterRefer.pintCtrlWidth + shtButtonWidth + 3.0)
 
+            objFontFore.Dispose()
             '前要素部品考慮無し ボタン幅を得るための座標計算
             objFontFore = New Drawing.Font(FontFamily.GenericSerif, 12, objFontStyle, GraphicsUnit.Pixel)
             sizeText = formGraphics.MeasureString("クリア", objFontFore)
@@ -461,6 +464,7 @@ Namespace View.Control
             ' 31 + 0 + 0 + 2 = 134.5, which rounds to even as 134. Either conversion throws if the
             ' total exceeds the Short range.
             objFont.Dispose()
+            objFontFore.Dispose()
 
             '要素はずさず算出
             rshtWidth = CShort((shtMargin + (shtPreFixWidthFore * (2 + 4 + 2)) + 6))
