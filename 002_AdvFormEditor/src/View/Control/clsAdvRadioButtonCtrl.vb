@@ -162,6 +162,11 @@ Namespace View.Control
 
       tmpFont.Dispose()
 
+      icoBtnOn.Dispose()
+      icoBtnOff.Dispose()
+      imgOn.Dispose()
+      imgOff.Dispose()
+
     End Sub
 
 #End Region
@@ -226,6 +231,8 @@ Namespace View.Control
         If shtMax < shtWork Then shtMax = shtWork
 
       Next i
+
+      tmpFont.Dispose()
 
       ' The widest line decides the width, not the sum of all options.
       rshtWidth = shtMax
