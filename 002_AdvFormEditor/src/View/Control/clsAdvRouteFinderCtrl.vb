@@ -168,7 +168,7 @@ Namespace View.Control
       rcText.Width = rcField.Width
       rcText.Height = rcField.Height
 
-      vArgs.Graphics.DrawString(objCtrl.pstrButton, objFont, New SolidBrush(SystemColors.ControlText), rcText, sfF)
+      vArgs.Graphics.DrawString(objCtrl.pstrButton, objFont, SystemBrushes.ControlText, rcText, sfF)
 
       If objCtrl.pstrPreFixBack <> "" Then
         rcText.X = CType((pshtX + shtFixedDivider + rcDvider.Width + rcField.Width) + (shtButtonWidth / 8) + 1, Single)
@@ -191,7 +191,7 @@ Namespace View.Control
       pnLast.Dispose()
       pnLastPlus.Dispose()
       pnLightDark.Dispose()
-      pnMove.Dispose()
+      pnGrayBr.Dispose()
 
 
     End Sub
@@ -265,6 +265,7 @@ Namespace View.Control
       End If
 
       tmpFont.Dispose()
+      objFont.Dispose()
 
       ' With no labels and a 30-pixel caption, the button is 36, shtMax is 142, the reported width
       ' is 150 and the stored pshtWidth is 144.
