@@ -553,9 +553,9 @@ Namespace View.Item
                         ReDim Preserve pobjCtrl(pshtCtrlCnt)
 
                         ' The item height follows the text area: a control 60 high makes the item
-                        ' 63 high. rshtSize reports control height + 4 minus the old item height,
-                        ' here 38 when the item was 26, so the caller can move what lies below.
-                        rshtSize = CInt(robjCtrl.pshtHeight + 4 - pshtHeight)
+                        ' 63 high. rshtSize reports control height + 3 minus the old item height,
+                        ' here 37 when the item was 26, so the caller can move what lies below.
+                        rshtSize = CInt(robjCtrl.pshtHeight + 3 - pshtHeight)
                         pshtHeight = CInt(robjCtrl.pshtHeight + 3)
 
                         pshtTitleHeight = CShort(pshtHeight - 1)
