@@ -617,7 +617,9 @@ Namespace View.Line
         objTitleFormatVertical.Dispose()
         objFontItem.Dispose()
         objFontPreFix.Dispose()
+        objFontDetail.Dispose()
         objBackBrush.Dispose()
+        objInputBackBrush.Dispose()
         objInputInBackBrush.Dispose()
         objDetailBandPen.Dispose()
         objBorderPen.Dispose()
@@ -714,6 +716,7 @@ Namespace View.Line
 
             Next
 
+            rshtSize = shtSize
             shtCnt = pshtCtrlCnt
 
         Else
@@ -894,7 +897,7 @@ Namespace View.Line
             Next
 
         Else
-            If objCol.pblnCalc Then
+            If objCol.pblnCalc AndAlso Not IsNothing(objCol.pobjCalcCtrl) Then
 
                 If objCol.pobjCalcCtrl.pobjCtrl.pstrPreFixFore <> "" Then
                     sizeObj = formGraphics.MeasureString(objCol.pobjCalcCtrl.pobjCtrl.pstrPreFixFore, objFontDetail)
