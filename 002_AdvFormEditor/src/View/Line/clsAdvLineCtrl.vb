@@ -148,7 +148,7 @@ Namespace View.Line
         ''' <summary>親の行コントロールのコレクション番号を取得します。</summary>
         Public Function GetParentLineNumber() As Integer?
             For Each objBlock As clsAdvBlockCtrl In basAdvEditCommon.pobjAdvBlockLayout.pobjBlock
-                If objBlock.pobjBlock.pobjCtrl IsNot Nothing Then
+                If objBlock IsNot Nothing AndAlso objBlock.pobjBlock.pobjCtrl IsNot Nothing Then
                     If (From objLine As clsAdvLineCtrlBase In objBlock.pobjBlock.pobjCtrl Where objLine Is Me).Any Then
                         Return Array.IndexOf(objBlock.pobjBlock.pobjCtrl, Me)
                     End If
@@ -559,7 +559,7 @@ Namespace View.Line
                             shtOtherWidth = CType(vshtSizeMax - shtWork, Short)
                         Else
                             shtStartX = vshtX
-                            For t As Integer = 1 To pshtCtrlCnt - 1
+                            For t As Integer = 1 To i - 1
                                 shtStartX = shtStartX + vshtTitleMax(t) + vshtInputMax(vshtItemMax, t)
                             Next
                             shtStartX = shtStartX - 1
