@@ -142,6 +142,8 @@ Public Module basAdvEditCommon
             Return enumControlType.DetailSum
         ElseIf A = 14S Then
             Return enumControlType.DMAttribute
+        ElseIf A = 15S Then
+            Return enumControlType.ReferenceControl
         End If
     End Function
     ''' <summary>
