@@ -87,6 +87,7 @@ Public Class clsAdvBlockLayout
 
         ' Clears all blocks before the loop below rebuilds them from pobjAdvForm.
         _pobjBlock = Nothing
+        _pshtBlockCount = 0
 
         ' Starts at 1 because slot 0 of both arrays is not a real block. Each entity block of
         ' the three handled types appends exactly one layout block, which keeps wintBlockCnt
