@@ -481,13 +481,13 @@ Public Class clsAdvClipboard
                                                        pshtSetYPosition = basAdvEditCommon.pobjAdvBlockLayout.pobjBlock(shtBlockCount). _
                                                        pshtSetYPosition + shtHeight
                                 Next shtBlockCount
-                                basAdvEditCommon.pobjAdvSelect.pSelectCls()
                                 'メモリーリセット
                                 basAdvEditCommon.pobjAdvBlockLayout.pobjBlock(basAdvEditCommon.pobjAdvSelect.pshtSelctBlock). _
                                     mResetMemory()
 
                                 basAdvEditCommon.pobjAdvBlockLayout.mReSetLayoutBlock( _
                                                        vobjGraphics, basAdvEditCommon.pobjAdvSelect.pshtSelctBlock)
+                                basAdvEditCommon.pobjAdvSelect.pSelectCls()
                                 intShow = True
                             Else
                                 basAdvEditCommon.pobjAdvUndo.mUndoClear()
