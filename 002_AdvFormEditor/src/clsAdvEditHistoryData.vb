@@ -107,7 +107,7 @@ Public Class clsAdvEditHistoryData
                     ' order chronological rather than the text order of the stored value. p is
                     ' Object, so pstrRegDate is resolved at run time. OrderBy is stable, so equal
                     ' dates keep the query order.
-                    Dim objItems As Object = robjRegistList.Cast(Of Object).OrderBy(Function(p) Date.Parse(p.pstrRegDate))
+                    Dim objItems As Object = robjRegistList.Cast(Of Object).OrderBy(Function(p) If(p.pstrRegDate Is Nothing, Date.MinValue, Date.Parse(CStr(p.pstrRegDate))))
                     robjRegistList = Nothing
                     robjRegistList = New ArrayList
                     For Each tmpObj As Object In objItems
