@@ -245,6 +245,8 @@ Public Class clsAdvEditLayoutRegistData
             If mblnRet = True Then
                 mstrLayout = Trim(mobjDr("EDITOR_REGIST_LayoutFile"))
             Else
+                mobjADO.AdvDataReaderClose()
+                rstrError = "指定されたフォーム番号のレイアウトファイルは見つかりませんでした"
                 Return False
             End If
             mobjADO.AdvDataReaderClose()
