@@ -177,6 +177,9 @@ Public Class EditorDatabaseTests
         objEdit = New clsAdvEditorFormDataEdit With {.mstrFormName = "新", .mstrRouteID = "R3"}
         Assert.True(objEdit.mUpdateData(strError, "T4U1"), strError)
         Assert.Equal("新|R3", mRows("select FORM_FormName, FORMR_RouteNum from FORM_MST join FORM_ROUTE on FORMR_FormNum = FORM_FormNum where FORM_FormNum = @p0", "T4U1"))
+        ' ルートのないフォームも保存できる
+        objEdit = New clsAdvEditorFormDataEdit With {.mstrFormName = "新"}
+        Assert.True(objEdit.mUpdateData(strError, "T4U1"), strError)
     End Sub
 
     <Fact>
@@ -185,8 +188,9 @@ Public Class EditorDatabaseTests
         mDeleteForm("T4R1")
         mExec("insert into FORM_MST (FORM_FormNum, FORM_FormName) values (@p0, @p1)", "T4R1", "旧")
         mExec("insert into FORM_ROUTE (FORMR_FormNum, FORMR_RouteNum, FORMR_Order) values (@p0, 'R9', 1)", "T4R1")
-        ' ルートがないと mInsertRouteData が失敗を返す。FORM_MST の更新と FORM_ROUTE の削除の後なので、どちらも取り消される
-        Dim objEdit As New clsAdvEditorFormDataEdit With {.mstrFormID = "T4R1", .mstrFormName = "新"}
+        ' 公開範囲 (FORMO_MST) の登録が失敗する。FORM_MST の更新と FORM_ROUTE の書換えの後なので、どちらも取り消される
+        mExec("create trigger if not exists T4R1_FAIL before insert on FORMO_MST when new.FORMO_FormNum = 'T4R1' begin select raise(abort, 'T4R1'); end")
+        Dim objEdit As New clsAdvEditorFormDataEdit With {.mstrFormID = "T4R1", .mstrFormName = "新", .mstrRouteID = "R1"}
         Assert.False(objEdit.mUpdateData(strError))
         Assert.Equal("旧", mRows("select FORM_FormName from FORM_MST where FORM_FormNum = @p0", "T4R1"))
         Assert.Equal("R9", mRows("select FORMR_RouteNum from FORM_ROUTE where FORMR_FormNum = @p0", "T4R1"))

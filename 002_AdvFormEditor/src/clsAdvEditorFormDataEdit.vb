@@ -165,7 +165,7 @@ Public Class clsAdvEditorFormDataEdit
         Dim strRouteNum() As String '稟議ルート配列
         Dim strSQL As String
         Dim lngI As Long
-        Dim blnRet As Boolean
+        Dim blnRet As Boolean = True
 
         If IsNothing(vobjDataAccess) = False Then
 
