@@ -45,9 +45,10 @@ Public Class clsCommon
         Dim objfile As FileStream = Nothing
 
         Try
+            Dim objBuffer As New MemoryStream()
+            objSerializer.Serialize(objBuffer, vobjSetting)
             objfile = New FileStream(strFilePath, FileMode.Create)
-            objSerializer.Serialize(objfile, vobjSetting)
-        Catch ex As Exception
+            objBuffer.WriteTo(objfile)
         Finally
             If Not IsNothing(objfile) Then objfile.Close()
         End Try
