@@ -254,8 +254,8 @@ Public Class clsMethod
                 'ステージ条件のコントロールID確認
                 iTemp = 0
 
-                ' pstrCtrlName must parse as a whole Int32 here.
-                If Integer.TryParse(MobjStageData.pstrCtrlName, iTemp) = False Then
+                ' pstrCtrlName is a key, or group key, comma, radio key; each part must parse as Int32.
+                If MobjStageData.pstrCtrlName Is Nothing OrElse MobjStageData.pstrCtrlName.Split(","c).Any(Function(s As String) Integer.TryParse(s, 0) = False) Then
                     rstrText.AppendLine(String.Format("ステージ条件に設定された{0}のコントロールIDが不正です。", MobjStageData.pstrCtrlName))
                 End If
             Next
