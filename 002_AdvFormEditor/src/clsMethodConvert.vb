@@ -152,7 +152,6 @@ Public Class clsMethodConvert
                 objJobNo.pstrPreFixFore = objOldJobNo.pstrPreFixFore
                 objJobNo.pstrRW = objOldJobNo.pstrRW
                 objJobNo.pstrTitle = objOldJobNo.pstrTitle
-                objJobNo.pobjJobNoSetting.penumJobNoTimingType = clsAdvFrmJobNo.enumJobNoTimingType.Insert
 
                 '変換処理を追加
                 Dim objJobNoSetting As FENDADEX.EV.AF.Form.JobNo.clsAdvFrmJobNoItem() = _
@@ -167,6 +166,7 @@ Public Class clsMethodConvert
                     (clsAdvFrmJobNo.enumJobNumberType.AutoJobNo)
 
                 objJobNo.pobjJobNoSetting = New FENDADEX.EV.AF.Form.JobNo.clsAdvFrmJobNo(objJobNoSetting)
+                objJobNo.pobjJobNoSetting.penumJobNoTimingType = clsAdvFrmJobNo.enumJobNoTimingType.Insert
                 ' Among the control types handled here, this flag is set only for job number
                 ' controls.
                 objJobNo.pblnConvertFlag = True
