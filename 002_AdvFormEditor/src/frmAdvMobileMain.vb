@@ -141,8 +141,8 @@ Public Class frmAdvMobileMain
                 blnRet = objAdvEditLayoutRegistData.mGetRegistLayoutFile(_strFormNo, 1, strLayout, strErrMsg)
                 If (blnRet) Then
                     pobjAdvForm = AdvFormEditor.Logic.FormCommon.clsSerializer.DeSerializeFormXMLString(strLayout)
-                    pobjAdvForm.pstrName = _strFormName
                     If (pobjAdvForm IsNot Nothing) Then
+                        pobjAdvForm.pstrName = _strFormName
                         Dim objGeneMobileMain As New clsAdvGenerateMobileMain(pobjAdvForm)
                         blnRet = objGeneMobileMain.mGenerateASPX(Me.txtOutPath.Text, strErrMsg)
                     End If
