@@ -238,7 +238,7 @@ Public Class frmPE_MasterReferDetail
     ''' マスタ設定を画面へ表示（　項目）
     ''' </summary>
     Private Sub GetPropertyDisplay(ByVal vaobjMasterItem() As FENDADEX.EV.AF.Form.Master.clsAdvFrmMasterItem)
-        For Each row As DataGridViewRow In dgvDisplay.Rows
+        For Each row As DataGridViewRow In dgvDisplay.Rows.Cast(Of DataGridViewRow)().ToArray()
             Dim Query = From clsItem As FENDADEX.EV.AF.Form.Master.clsAdvFrmMasterItem In vaobjMasterItem _
                         Where clsItem.pstrColumnName = DirectCast(row.Cells(frmPE_MasterReferDetail.enumDisplayName.ColumnName.ToString).Value, String)
 
@@ -786,6 +786,7 @@ Public Class frmPE_MasterReferDetail
 
                 Catch ex As Exception
                     blnSuccess = False
+                    mCloseConnection(objCnn)
                 End Try
                 If blnSuccess Then
                     If Not objCnn Is Nothing Then
@@ -823,20 +824,24 @@ Public Class frmPE_MasterReferDetail
                             End If
                         Next
                     End If
-                    ' At least one column must pass the filter, because index 0 on an empty list
-                    ' throws. Setting the index raises the combo handlers, which assign the roles
-                    ' in the grid.
-                    Me.cmbKeyColumn.SelectedIndex = 0
-
-                    ' With two or more columns, the first becomes the key and the second the
-                    ' display value. With one column, both combos name it and it becomes
-                    ' Key+display.
-                    If Me.cmbDspColumn.Items.Count > 1 Then
-                        Me.cmbDspColumn.SelectedIndex = 1
+                    ' When no column passes the filter, Save stays disabled. Otherwise setting the
+                    ' index raises the combo handlers, which assign the roles in the grid.
+                    If Me.cmbKeyColumn.Items.Count = 0 Then
+                        basAdvEditCommon.basWfs_CommonErrMsg("カラム情報の取得に失敗しました")
+                        Me.btnSave.Enabled = False
                     Else
-                        Me.cmbDspColumn.SelectedIndex = 0
+                        Me.cmbKeyColumn.SelectedIndex = 0
+
+                        ' With two or more columns, the first becomes the key and the second the
+                        ' display value. With one column, both combos name it and it becomes
+                        ' Key+display.
+                        If Me.cmbDspColumn.Items.Count > 1 Then
+                            Me.cmbDspColumn.SelectedIndex = 1
+                        Else
+                            Me.cmbDspColumn.SelectedIndex = 0
+                        End If
+                        Me.btnSave.Enabled = True
                     End If
-                    Me.btnSave.Enabled = True
 
                 Else
                     basAdvEditCommon.basWfs_CommonErrMsg("カラム情報の取得に失敗しました")
