@@ -144,7 +144,7 @@ Public Class clsAdvCalculateAccount
 
                 Case clsDefinition.enumCalcItemType.FixedValue
                     objCalcItemFixed = CType(objCalcItem, clsAdvCalcItemFixedValue)
-                    rstrText.Append(objCalcItemFixed.pdblFixedValue.ToString)
+                    rstrText.Append(objCalcItemFixed.pdblFixedValue.ToString(System.Globalization.CultureInfo.InvariantCulture))
                     If blnExec = False Then
                         blnExec = True
                     Else
