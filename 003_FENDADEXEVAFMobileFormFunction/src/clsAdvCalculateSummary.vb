@@ -66,10 +66,10 @@ Public Class clsAdvCalculateSummary
         rstrText.AppendLine(vbTab & vbTab & "var blnExcute = false;")
         rstrText.AppendLine(vbTab & vbTab & "var intCalcRet = 0;")
 
-        ' Only Average needs a row count, and only Min needs a first-row flag.
+        ' Only Average needs a row count, and only Min and Max need a first-row flag.
         If Me.penumCalcSummaryType = clsDefinition.enumCalcSummaryType.Average Then
             rstrText.AppendLine(vbTab & vbTab & "var intCounter = 0;")
-        ElseIf Me.penumCalcSummaryType = clsDefinition.enumCalcSummaryType.MinType Then
+        ElseIf Me.penumCalcSummaryType = clsDefinition.enumCalcSummaryType.MinType OrElse Me.penumCalcSummaryType = clsDefinition.enumCalcSummaryType.MaxType Then
             rstrText.AppendLine(vbTab & vbTab & "var blnMinInitialAdd = false;")
         End If
 
@@ -89,7 +89,8 @@ Public Class clsAdvCalculateSummary
 
         Select Case Me.penumCalcSummaryType
             Case clsDefinition.enumCalcSummaryType.MaxType
-                rstrText.AppendLine(vbTab & vbTab & vbTab & vbTab & String.Format("if (mCalcNumeric(frmFormData.elements(""{0}_"" + intIndex).value) > intCalcRet) intCalcRet = mCalcNumeric(frmFormData.elements(""{1}_"" + intIndex).value);", Me.pstrTargetHTMLControlID, Me.pstrTargetHTMLControlID))
+                rstrText.AppendLine(vbTab & vbTab & vbTab & vbTab & String.Format("if (blnMinInitialAdd == false || mCalcNumeric(frmFormData.elements(""{0}_"" + intIndex).value) > intCalcRet) intCalcRet = mCalcNumeric(frmFormData.elements(""{1}_"" + intIndex).value);", Me.pstrTargetHTMLControlID, Me.pstrTargetHTMLControlID))
+                rstrText.AppendLine(vbTab & vbTab & vbTab & vbTab & "blnMinInitialAdd = true;")
             Case clsDefinition.enumCalcSummaryType.MinType
                 rstrText.AppendLine(vbTab & vbTab & vbTab & vbTab & "if (blnMinInitialAdd == false)")
                 rstrText.AppendLine(vbTab & vbTab & vbTab & vbTab & "{")
