@@ -65,7 +65,7 @@ Public Class clsAdvDBAssociation
             Return _pblnNumericNullInsert
         End Get
         Set(ByVal value As Boolean)
-            _pblnNumericNullInsert = True
+            _pblnNumericNullInsert = value
         End Set
     End Property
 
@@ -754,8 +754,8 @@ Public Class clsAdvDBAssociation
 
                         '' HtmlGenericControl
                         Case "HtmlGenericControl"
-                            Dim objHtmlInput As HtmlInputHidden = CType(objCtrl, HtmlInputHidden)
-                            strData = clsMethod.mGetXmlEncodeString(objHtmlInput.Value)
+                            Dim objHtmlInput As HtmlGenericControl = CType(objCtrl, HtmlGenericControl)
+                            strData = clsMethod.mGetXmlEncodeString(objHtmlInput.InnerText)
 
                         '' HtmlInputHidden
                         Case "HtmlInputHidden"
@@ -1052,8 +1052,8 @@ Public Class clsAdvDBAssociation
 
                                     '' HtmlGenericControl
                                     Case "HtmlGenericControl"
-                                        Dim objHtmlInput As HtmlInputHidden = CType(objCtrl, HtmlInputHidden)
-                                        strData = clsMethod.mGetXmlEncodeString(objHtmlInput.Value)
+                                        Dim objHtmlInput As HtmlGenericControl = CType(objCtrl, HtmlGenericControl)
+                                        strData = clsMethod.mGetXmlEncodeString(objHtmlInput.InnerText)
 
                                     '' HtmlInputHidden
                                     Case "HtmlInputHidden"
