@@ -100,12 +100,12 @@ Public MustInherit Class clsAdvDefaultBase
                         Dim lobjNumeric As clsAdvFormatNumeric = DirectCast(vobjFormat, clsAdvFormatNumeric)
                         Dim lstrFormat As String
                         If lobjNumeric.pblnCommaEdit Then
-                            lstrFormat = "###,###,###"
+                            lstrFormat = "###,###,##0"
                         Else
-                            lstrFormat = "#"
+                            lstrFormat = "0"
                         End If
                         ' The last decimal place is "0", so it is always shown. With commas and 1
-                        ' decimal the format is "###,###,###.0", and 1234.5 shows as "1,234.5".
+                        ' decimal the format is "###,###,##0.0", and 1234.5 shows as "1,234.5".
                         For l As Integer = 1 To lobjNumeric.pintDecimal
                             If l = 1 Then lstrFormat &= "."
                             If l = lobjNumeric.pintDecimal Then
@@ -116,10 +116,10 @@ Public MustInherit Class clsAdvDefaultBase
                         Next
                         ' With no commas and no decimals, the text is kept as entered and is not
                         ' rounded.
-                        If lstrFormat = "#" Then
+                        If lstrFormat = "0" Then
                             .Value = pstrDefaultValue
                         Else
-                            .Value = Format(Val(pstrDefaultValue), lstrFormat)
+                            .Value = Format(Double.Parse(pstrDefaultValue), lstrFormat)
                         End If
                     Else
                         .Value = pstrDefaultValue
