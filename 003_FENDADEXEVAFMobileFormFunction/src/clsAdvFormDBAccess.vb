@@ -131,8 +131,8 @@ Public Class clsAdvFormDBAccess
     ''' <param name="vobjPage">ページ</param>
     ''' <returns>申請XML</returns>
     Public Function mGetApplyDataXML(ByVal vobjPage As Page) As String
-        ' Fragments are joined in configuration order. An exception ends the loop, and the text
-        ' appended before it is returned with no error reported.
+        ' Fragments are joined in configuration order. An exception ends the loop and is passed
+        ' on to the caller.
         Dim blnRet As Boolean = True
         Dim robjWork As New StringBuilder
         Dim robjDB As clsAdvDBAssociation
@@ -142,6 +142,7 @@ Public Class clsAdvFormDBAccess
             Next
         Catch ex As Exception
             blnRet = False
+            Throw
         End Try
         Return robjWork.ToString
     End Function
