@@ -183,8 +183,8 @@ Public MustInherit Class clsAdvFormatBase
                 Dim objControl As HtmlInputText = raobjControl(0)
                 objControl.Value = mFormatChange(vstrValue).ToString
             Case "HtmlGenericControl"
-                Dim objControl As HtmlInputHidden = raobjControl(0)
-                objControl.Value = mFormatChange(vstrValue).ToString
+                Dim objControl As HtmlGenericControl = raobjControl(0)
+                objControl.InnerText = mFormatChange(vstrValue).ToString
             Case "HtmlInputHidden"
                 Dim objControl As HtmlInputHidden = raobjControl(0)
                 objControl.Value = mFormatChange(vstrValue).ToString
@@ -235,7 +235,10 @@ Public MustInherit Class clsAdvFormatBase
         'Controlを取得()
         Dim objForm As HtmlForm = robjPage.Form
         ' A single control has no row, so format and index are passed as Nothing.
-        mSetReadWriteState(objForm.FindControl(vstrCtrlName), vblnIsReadOnly, venumInputType, Nothing, Nothing)
+        Dim objTargetControl As Control = objForm.FindControl(vstrCtrlName)
+        If Not objTargetControl Is Nothing Then
+            mSetReadWriteState(objTargetControl, vblnIsReadOnly, venumInputType, Nothing, Nothing)
+        End If
 
         '必須マーク()
         Dim objLabel As HtmlGenericControl = objForm.FindControl("lbl" & vstrCtrlName)
@@ -522,7 +525,7 @@ Public MustInherit Class clsAdvFormatBase
                         Next
                         objCheckScript.AppendLine(")")
                         objCheckScript.AppendLine(vstrTab & "{")
-                        objCheckScript.AppendLine(vstrTab & vbTab & String.Format("strMeg = ""{0}は省略できません"";", vstrTitle))
+                        objCheckScript.AppendLine(vstrTab & vbTab & String.Format("strMeg = ""{0}は省略できません"";", vstrTitle.Replace(vbCrLf, "").Replace(vbCr, "").Replace(vbLf, "")))
                         objCheckScript.AppendLine(vstrTab & vbTab & String.Format("ctlError = frmFormData.elements(""{0}"");", String.Format(vastrCtrlName(0), "_"" + intIndex + """)))
                         objCheckScript.AppendLine(vstrTab & vbTab & "return false;")
                         objCheckScript.AppendLine(vstrTab & "}")
