@@ -166,9 +166,9 @@ Public Class clsAdvFormatChar
             ' nothing, and a repeated character emits a repeated block.
             For Each chrSuppression As Char In pchrSuppression
 
-                sb.AppendLine(vstrTab & String.Format("if (mInStr(frmFormData.{0}.value, ""{1}"") > 0 )", vastrCtrlName(0), chrSuppression.ToString))
+                sb.AppendLine(vstrTab & String.Format("if (mInStr(frmFormData.{0}.value, ""{1}"") > 0 )", vastrCtrlName(0), chrSuppression.ToString.Replace("\", "\\").Replace("""", "\""")))
                 sb.AppendLine(vstrTab & "{")
-                sb.AppendLine(vstrTab & vbTab & String.Format("strMeg = ""{0}に（{1}）が含まれています""", vstrTitle.Replace(vbCrLf, "").Replace(vbCr, "").Replace(vbLf, ""), chrSuppression.ToString))
+                sb.AppendLine(vstrTab & vbTab & String.Format("strMeg = ""{0}に（{1}）が含まれています""", vstrTitle.Replace(vbCrLf, "").Replace(vbCr, "").Replace(vbLf, ""), chrSuppression.ToString.Replace("\", "\\").Replace("""", "\""")))
                 sb.AppendLine(vstrTab & vbTab & String.Format("ctlError = frmFormData.{0};", vastrCtrlName(0)))
                 sb.AppendLine(vstrTab & vbTab & "return false;")
                 sb.AppendLine(vstrTab & "}")
@@ -222,9 +222,9 @@ Public Class clsAdvFormatChar
 
             For Each chrSuppression As Char In pchrSuppression
 
-                sb.AppendLine(vstrTab & String.Format("if (mInStr(frmFormData.elements(""{0}_"" + intIndex).value, ""{1}"") > 0 )", vastrCtrlName(0), chrSuppression.ToString))
+                sb.AppendLine(vstrTab & String.Format("if (mInStr(frmFormData.elements(""{0}_"" + intIndex).value, ""{1}"") > 0 )", vastrCtrlName(0), chrSuppression.ToString.Replace("\", "\\").Replace("""", "\""")))
                 sb.AppendLine(vstrTab & "{")
-                sb.AppendLine(vstrTab & vbTab & String.Format("strMeg = ""{0}に（{1}）が含まれています""", vstrTitle.Replace(vbCrLf, "").Replace(vbCr, "").Replace(vbLf, ""), chrSuppression.ToString))
+                sb.AppendLine(vstrTab & vbTab & String.Format("strMeg = ""{0}に（{1}）が含まれています""", vstrTitle.Replace(vbCrLf, "").Replace(vbCr, "").Replace(vbLf, ""), chrSuppression.ToString.Replace("\", "\\").Replace("""", "\""")))
                 sb.AppendLine(vstrTab & vbTab & String.Format("ctlError = frmFormData.elements(""{0}_"" + intIndex);", vastrCtrlName(0)))
                 sb.AppendLine(vstrTab & vbTab & "return false;")
                 sb.AppendLine(vstrTab & "}")
