@@ -265,8 +265,8 @@ Public Class clsAdvFormatDate
 
             Select Case robjControl.GetType.Name
                 ' Both branches emit the same non-empty test. Nothing is emitted unless the
-                ' control's type name is HtmlInputText.
-                Case GetType(HtmlInputText).Name
+                ' control's type name is HtmlInputText or HtmlGenericControl.
+                Case GetType(HtmlInputText).Name, GetType(HtmlGenericControl).Name
 
                     sb.AppendLine(vstrTab & String.Format("if (document.getElementById(""{0}_"" + vintIndex).innerText != """" )", vastrCtrlName(0)))
                     sb.AppendLine(vstrTab & "{")
@@ -278,7 +278,7 @@ Public Class clsAdvFormatDate
         Else
 
             Select Case robjControl.GetType.Name
-                Case GetType(HtmlInputText).Name
+                Case GetType(HtmlInputText).Name, GetType(HtmlGenericControl).Name
 
                     sb.AppendLine(vstrTab & String.Format("if (document.getElementById(""{0}_"" + vintIndex).innerText != """" )", vastrCtrlName(0)))
                     sb.AppendLine(vstrTab & "{")
