@@ -37,6 +37,9 @@ Public MustInherit Class clsAdvHTMLCustomBase
 
         ' CType throws if the found control is not an HtmlControl.
         Dim objWork As HtmlControl = CType(robjForm.FindControl(vstrCtrlName), HtmlControl)
+        If objWork Is Nothing Then
+            Exit Sub
+        End If
 
         Me.mHTMLCustomAdd(objWork, venumAddType, vstrLanguageCode)
 
