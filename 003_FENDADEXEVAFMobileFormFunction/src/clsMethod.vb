@@ -29,6 +29,10 @@ Public Class clsMethod
             Return objDeserializedObject
         Catch ex As Exception
         Throw ex
+        Finally
+            If objReadFileStream IsNot Nothing Then
+                objReadFileStream.Close()
+            End If
         End Try
     End Function
     ''' <summary>
