@@ -159,7 +159,7 @@ Public Class clsAdvCalculateSubtotal
 
                 Case clsDefinition.enumCalcItemType.FixedValue
                     objCalcItemFixed = CType(objCalcItem, clsAdvCalcItemFixedValue)
-                    rstrText.Append(objCalcItemFixed.pdblFixedValue.ToString)
+                    rstrText.Append(objCalcItemFixed.pdblFixedValue.ToString(System.Globalization.CultureInfo.InvariantCulture))
                     If blnExec = False Then
                         blnExec = True
                     Else
