@@ -216,7 +216,7 @@ Public Class clsAdvBlockLayout
         Select Case vshtBlockType
             Case clsDefinition.enumBlockType.LabelBlock                         'Label
                 Dim wobjLabelBlock As clsAdvBlockLabel
-                wshtWidth = 790 : wshtHeight = 20
+                wshtWidth = ADV_EDIT_BATR_LABELWIDTH : wshtHeight = ADV_EDIT_BATR_LABELHEIGHT
                 wobjLabelBlock = New clsAdvBlockLabel
                 wobjLabelBlock.mInit(wshtXPosition, wshtYPosition, wshtWidth, wshtHeight)
 
@@ -246,7 +246,7 @@ Public Class clsAdvBlockLayout
 
             Case clsDefinition.enumBlockType.MultiLineBlock
                 Dim wobjMultiLineBlock As clsAdvBlockMultiLine
-                wshtWidth = 790 : wshtHeight = 84
+                wshtWidth = ADV_EDIT_BATR_LINEWIDTH : wshtHeight = 84
                 wobjMultiLineBlock = New clsAdvBlockMultiLine
                 wobjMultiLineBlock.mInit(wshtXPosition, wshtYPosition, wshtWidth, wshtHeight, 3)
 

@@ -407,11 +407,11 @@ Namespace View.Block
       ' Takes the measured width when it is at least the current width and at most 790; text
       ' above 790 gives 790, otherwise the current width stays. Current 100, text 150 gives 150.
       ' Current 300, text 150 gives 300. Text 900 gives 790.
-      If Me.pshtWidth <= shtWidth And shtWidth <= 790 Then
+      If Me.pshtWidth <= shtWidth And shtWidth <= ADV_EDIT_BATR_LABELWIDTH Then
         Me.pshtWidth = shtWidth
-      ElseIf shtWidth > 790 Then
+      ElseIf shtWidth > ADV_EDIT_BATR_LABELWIDTH Then
         'ラベルの最大幅は全体幅（790）とし、全体幅を超える場合最大幅に抑える 2010.03.23
-        Me.pshtWidth = 790
+        Me.pshtWidth = ADV_EDIT_BATR_LABELWIDTH
       End If
       pLayout = True
 
@@ -484,8 +484,8 @@ Namespace View.Block
       '現在の幅と文字幅で大きい方を採用する
       shtWidth = CShort(shtText.Width + 2)
       ' The same width rule as the single-argument overload, with the result kept local.
-      If shtWidth > 790 Then
-        shtWidth = 790
+      If shtWidth > ADV_EDIT_BATR_LABELWIDTH Then
+        shtWidth = ADV_EDIT_BATR_LABELWIDTH
       ElseIf Me.pshtWidth > shtWidth Then
         shtWidth = Me.pshtWidth
       End If
