@@ -581,11 +581,7 @@ Public Class clsAdvBlockMultiLine
                 shtMultiLineQNum = 0
                 shtItemD(shtCntL, shtCntL) = 0
                 For shtCntI = 1 To shtCntL
-                    If shtCntI = shtCntL Then
-                        shtMultiLineQNum = CType(shtMultiLineQNum + shtItemC(shtCntI) + shtItemD(shtCntL, shtCntI), Short)
-                    Else
-                        shtMultiLineQNum = CType(shtMultiLineQNum + shtItemC(shtCntI) + shtItemD(shtCntL, shtCntI), Short)
-                    End If
+                    shtMultiLineQNum = CType(shtMultiLineQNum + shtItemC(shtCntI) + shtItemD(shtCntL, shtCntI), Short)
                 Next shtCntI
                 ' The last input of each row takes whatever width is left.
                 shtItemD(shtCntL, shtCntL) = CType(shtLineWidth - shtMultiLineQNum, Short)
@@ -593,15 +589,9 @@ Public Class clsAdvBlockMultiLine
         Next shtCntL
 
         'rshtWidthの返却処理
-        If Me.pshtWidth < shtLineWidth Then
-            pLayout = True
-            rshtWidth = CType(shtLineWidth - Me.pshtWidth, Short)
-            Me.pshtWidth = shtLineWidth
-        Else
-            pLayout = True
-            rshtWidth = CType(shtLineWidth - Me.pshtWidth, Short)
-            Me.pshtWidth = shtLineWidth
-        End If
+        pLayout = True
+        rshtWidth = CType(shtLineWidth - Me.pshtWidth, Short)
+        Me.pshtWidth = shtLineWidth
 
         Dim objAdvMultiLineCtrl As clsAdvMultiLineCtrl
         Dim shtX As Short
