@@ -255,7 +255,7 @@ Public Class clsMethod
                 iTemp = 0
 
                 ' pstrCtrlName is a key, or group key, comma, radio key; each part must parse as Int32.
-                If MobjStageData.pstrCtrlName Is Nothing OrElse MobjStageData.pstrCtrlName.Split(","c).Any(Function(s As String) Integer.TryParse(s, 0) = False) Then
+                If MobjStageData.pstrCtrlName Is Nothing OrElse MobjStageData.pstrCtrlName.Split(","c).Any(Function(s As String) Integer.TryParse(s, iTemp) = False) Then
                     rstrText.AppendLine(String.Format("ステージ条件に設定された{0}のコントロールIDが不正です。", MobjStageData.pstrCtrlName))
                 End If
             Next
