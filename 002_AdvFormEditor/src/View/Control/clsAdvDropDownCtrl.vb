@@ -482,7 +482,7 @@ Public Class clsAdvDropDownCtrl
 		rshtWidth = shtWidth + (shtStrWidth * 6)
 
 		' This overwrites the width left by the last pPaint, and the next paint sets it again.
-		Me.pshtWidth = shtStrSize + shtPreFixFore + shtPreFixBack + pshtHeight - (shtStrWidth * 4) + (shtStrWidth * 2)
+		Me.pshtWidth = shtWidth + shtStrWidth
 
 	End Sub
 
