@@ -95,6 +95,20 @@ Public Class EditorWindowTests
                 Assert.True(pobjAdvBlockLayout.pChkPoint(.pshtX + .pshtWidth - 3, .pshtY + .pshtHeight - 3) > 0)
                 Assert.Equal(0, pobjAdvBlockLayout.pChkPoint(.pshtX + .pshtWidth + 3, .pshtY + .pshtHeight + 3))
             End With
+
+            ' moving a detail block's column moves its control with it
+            pobjFormController.AddBlock(clsDefinition.enumBlockType.DetailBlock)
+            pobjAdvSelect.pshtSelctBlock = 2
+            pobjAdvSelect.pshtSelectLine = 1
+            pobjFormController.AddDetailCtrl(enumControlType.TextBoxControl)
+            pobjAdvSelect.pshtSelectLine = 2
+            pobjFormController.AddDetailCtrl(enumControlType.DateControl)
+            mReLayout(objGraphics)
+            With DirectCast(pobjAdvBlockLayout.pobjBlock(2).pobjBlock, AdvFormEditor.View.Block.clsAdvDetailBlockLine)
+                Assert.True(.MoveLine(1, 2))
+                Assert.IsType(Of AdvFormEditor.View.Control.clsAdvDetailDateTextCtrl)(.pobjCtrl(1).pobjCtrl(1).pobjCtrl(1).pobjCtrl)
+                Assert.IsType(Of AdvFormEditor.View.Control.clsAdvDetailTextCtrl)(.pobjCtrl(2).pobjCtrl(1).pobjCtrl(1).pobjCtrl)
+            End With
         End Using
     End Sub
 

@@ -761,20 +761,21 @@ Namespace View.Line
         pshtInputHeight = clsAdvFrom.pshtInputHeight
         pshtDetailCtrlCnt = clsAdvFrom.pshtDetailCtrlCnt
 
+        'コントロール数を追加
+        ReDim Preserve pobjCtrl(clsAdvFrom.pshtCtrlCnt)
+
         'コントロールコピー
         If pshtCtrlCnt > 0 Then
 
-            'コントロール数を追加
-            ReDim Preserve pobjCtrl(pshtCtrlCnt)
-
-            For shtIndex = 0 To pshtCtrlCnt
+            For shtIndex = 1 To pshtCtrlCnt
 
                 If Not pobjCtrl(shtIndex) Is Nothing Then
                     pobjCtrl(shtIndex) = Nothing
 
                 End If
 
-                objAdvTo = pobjCtrl(shtIndex).pobjCtrl(1)
+                pobjCtrl(shtIndex) = New Item.clsAdvDetailLineItemCtrl
+                ReDim pobjCtrl(shtIndex).pobjCtrl(ITEMINDEX)
                 objAdvFrom = clsAdvFrom.pobjCtrl(shtIndex).pobjCtrl(1)
                 objAdvTo = New Control.clsAdvEditCtrl()
                 If objAdvFrom.pshtCtrlType = 0 Then
@@ -783,6 +784,7 @@ Namespace View.Line
                     objAdvTo.pCopy(objAdvFrom)
 
                 End If
+                pobjCtrl(shtIndex).pobjCtrl(ITEMINDEX) = objAdvTo
 
 
             Next
