@@ -713,7 +713,7 @@ Public Class clsAdvFrmMaster
             vintGetNumber = 30
         End If
         If vaobjMasterItem Is Nothing Then
-            ReDim vaobjMasterItem(2)
+            ReDim vaobjMasterItem(1)
             vaobjMasterItem(0) = New clsAdvFrmMasterItem(enumMasterItemType.Key, "キー", "25%", True, True, "", "", enumMasterItemDisplayType.None, 1)
             vaobjMasterItem(1) = New clsAdvFrmMasterItem(enumMasterItemType.Display, "表示値", "75%", True, True, "", "", enumMasterItemDisplayType.None, 1)
         End If
