@@ -513,9 +513,9 @@ Public Class clsAdvFrmMaster
     ''' <remarks>キーによる結合</remarks>
     Public Function mGetMasterDisplayValue(ByVal vstrKey As String) As String
         Dim rstrRet As String = ""
+        Dim objDataAccess As New clsAdvMasterDataAccess
         Try
             Dim stSQL As New StringBuilder
-            Dim objDataAccess As New clsAdvMasterDataAccess
             'キーに対する表示値を取得
             Dim objKey As clsAdvFrmMasterItem = (From pobj In Me.paobjMasterItem Where pobj.penumType = enumMasterItemType.Key).ToArray()(0)
             Dim objDisplay As clsAdvFrmMasterItem = (From pobj In Me.paobjMasterItem Where pobj.penumType = enumMasterItemType.Display).ToArray()(0)
@@ -547,7 +547,10 @@ Public Class clsAdvFrmMaster
                 ' A key with no matching record is an error, not an empty result.
                 Throw New Exception(String.Format("レコード（{0}）が見つかりません", vstrKey))
             End If
+            objDataAccess.AdvMasterDataReaderClose()
         Catch ex As Exception
+            '最後にデータリーダーを開いていた場合閉じる
+            objDataAccess.AdvMasterDataReaderClose()
             Throw ex
         End Try
 
