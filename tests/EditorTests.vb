@@ -75,8 +75,12 @@ Public Class EditorTests
     <Fact>
     Public Sub FormXmlRoundTrip()
         Dim objForm = mCreateForm()
+        objForm.pobjStyle = New clsStyle
+        objForm.pobjStyle.pstrBloBorderKind = "2本線"
+        objForm.pobjStyle.pstrBloBorderThickness = "太"
         Dim objRead = clsSerializer.DeSerializeFormXMLString(clsSerializer.SerializeFormXMLString(objForm))
         Assert.Equal(mDescribe(objForm), mDescribe(objRead))
+        Assert.Equal("double thick", objRead.pobjStyle.pstrBloBorderKind(True) & " " & objRead.pobjStyle.pstrBloBorderThickness(True))
         Assert.Equal({"LabelControl", "TextBoxControl", "LabelControl", "DateControl", "LabelControl", "LabelControl", "LabelControl",
                       "LabelControl", "TextBoxControl", "DropDownListControl", "LabelControl", "CheckBoxControl", "LabelControl", "RadioButtonControl",
                       "LabelControl", "LabelControl", "TextAreaControl"},

@@ -44,7 +44,6 @@ Namespace Entity.Base
         Private _pstrBloBorderThickness As String '枠線の太さ  thin medium thick
         <AdvFormEditor.Logic.FormControl.PropertyDisplayName("枠線の太さ")> _
         <Category("ブロック")> _
-        <Xml.Serialization.XmlElement("pstrBloBorderThickness")> _
         Public Property pstrBloBorderThickness(Optional ByVal blnMakeStyle As Boolean = False) As String
             Get
                 ' With blnMakeStyle True the getter returns the raw keyword, for building style
@@ -76,6 +75,20 @@ Namespace Entity.Base
             End Set
         End Property
         ''' <summary>
+        ''' The keyword as the XML file holds it. XmlSerializer skips the property above because it
+        ''' takes a parameter.
+        ''' </summary>
+        <Browsable(False)> _
+        <Xml.Serialization.XmlElement("pstrBloBorderThickness")> _
+        Public Property pstrBloBorderThicknessValue() As String
+            Get
+                Return Me._pstrBloBorderThickness
+            End Get
+            Set(ByVal Value As String)
+                Me._pstrBloBorderThickness = Value
+            End Set
+        End Property
+        ''' <summary>
         ''' Uses the same label and keyword scheme as the thickness property, with nine styles.
         ''' hidden and wave, named in the field comment, have no label: a stored one shows as
         ''' Nothing and cannot be set through this property.
@@ -86,7 +99,6 @@ Namespace Entity.Base
         ''' </summary>
         <AdvFormEditor.Logic.FormControl.PropertyDisplayName("枠線の種類")> _
         <Category("ブロック")> _
-        <Xml.Serialization.XmlElement("pstrBloBorderKind")> _
         Public Property pstrBloBorderKind(Optional ByVal blnMakeStyle As Boolean = False) As String
             Get
                 If blnMakeStyle Then
@@ -138,6 +150,20 @@ Namespace Entity.Base
                 ElseIf Value = "凸線" Then
                     Me._pstrBloBorderKind = "ridge"
                 End If
+            End Set
+        End Property
+        ''' <summary>
+        ''' The keyword as the XML file holds it. XmlSerializer skips the property above because it
+        ''' takes a parameter.
+        ''' </summary>
+        <Browsable(False)> _
+        <Xml.Serialization.XmlElement("pstrBloBorderKind")> _
+        Public Property pstrBloBorderKindValue() As String
+            Get
+                Return Me._pstrBloBorderKind
+            End Get
+            Set(ByVal Value As String)
+                Me._pstrBloBorderKind = Value
             End Set
         End Property
         ''' <summary>
