@@ -135,6 +135,48 @@ Public Class EditorWindowTests
     End Sub
 
     <Fact>
+    Public Sub MasterReferSaveKeepsTheGridEdits()
+        Using frmMaster As New frmPE_MasterReferDetail
+            frmMaster.Show()
+            Dim dgvDisplay = DirectCast(frmMaster.Controls.Find("dgvDisplay", True)(0), DataGridView)
+            Dim dgvSearch = DirectCast(frmMaster.Controls.Find("dgvSearch", True)(0), DataGridView)
+            ' as after reading a table's columns: two, the first the key and the second the display value
+            For Each strColumn In {"CODE", "NAME"}
+                frmMaster.mInsertDataGridViewDisplay(dgvDisplay, strColumn)
+                frmMaster.mInsertDataGridViewSearch(dgvSearch, strColumn, "System.String")
+                DirectCast(frmMaster.Controls.Find("cmbKeyColumn", True)(0), ComboBox).Items.Add(strColumn)
+                DirectCast(frmMaster.Controls.Find("cmbDspColumn", True)(0), ComboBox).Items.Add(strColumn)
+            Next
+            DirectCast(frmMaster.Controls.Find("cmbKeyColumn", True)(0), ComboBox).SelectedIndex = 0
+            DirectCast(frmMaster.Controls.Find("cmbDspColumn", True)(0), ComboBox).SelectedIndex = 1
+            dgvDisplay.Rows(1).Cells("Size").Value = "60%"
+            dgvSearch.Rows(0).Cells("Visible").Value = frmPE_MasterReferDetail.ADV_EDIT_MASTERREFER_YES
+
+            ' save: the column check fails without a database, and once its message is closed the dialog stays
+            Dim tmrMessage As New Timer With {.Interval = 200}
+            AddHandler tmrMessage.Tick, Sub()
+                                            Dim frmMessage = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(p) p IsNot frmMaster AndAlso Not TypeOf p Is frmAdvEditMain)
+                                            If frmMessage Is Nothing Then Exit Sub
+                                            tmrMessage.Stop()
+                                            frmMessage.Close()
+                                        End Sub
+            tmrMessage.Start()
+            GetType(frmPE_MasterReferDetail).GetMethod("btnSave_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmMaster, {Nothing, Nothing})
+            Assert.False(frmMaster.pblnOK)
+            Assert.Equal("60%", dgvDisplay.Rows(1).Cells("Size").Value)
+            Assert.Equal(frmPE_MasterReferDetail.ADV_EDIT_MASTERREFER_YES, dgvSearch.Rows(0).Cells("Visible").Value)
+
+            ' a single key and display row keeps its width too
+            DirectCast(frmMaster.Controls.Find("cmbDspColumn", True)(0), ComboBox).SelectedIndex = 0
+            dgvDisplay.Rows(0).Cells("Size").Value = "80%"
+            tmrMessage.Start()
+            GetType(frmPE_MasterReferDetail).GetMethod("btnSave_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmMaster, {Nothing, Nothing})
+            Assert.Equal(frmPE_MasterReferDetail.ADV_EDIT_MASTERREFER_KEYDISPLAY, dgvDisplay.Rows(0).Cells("Type").Value)
+            Assert.Equal("80%", dgvDisplay.Rows(0).Cells("Size").Value)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StageSetOnAnItemReachesTheGeneratedConfig()
         Using frmMain = mFormWithTextBox()
             ' the grid sets the item's stage, then raises PropertyValueChanged

@@ -542,9 +542,10 @@ Public Class frmPE_MasterReferDetail
             Dim objMaster As FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster
             Dim strMes As String = ""
             ' Running both combo handlers re-applies the key and display roles to the grids, so a
-            ' Type cell changed by hand cannot disagree with the combos. The rows they touch get
-            ' displayRowSetting's size, nowrap, visibility and order. Their captions are then
-            ' refilled from the title boxes.
+            ' Type cell changed by hand cannot disagree with the combos. A row whose role changes
+            ' gets displayRowSetting's size, nowrap, visibility and order; a row that keeps its role
+            ' keeps them as edited, and so do the search rows. Captions are then refilled from the
+            ' title boxes.
             cmbKeyColumn_SelectedIndexChanged(Nothing, Nothing)
             cmbDspColumn_SelectedIndexChanged(Nothing, Nothing)
 
@@ -1064,7 +1065,7 @@ Public Class frmPE_MasterReferDetail
         If rowKey IsNot Nothing Then
             ' A column that is already the display value becomes Key+display instead of losing
             ' that role.
-            If rowKey.Cells(frmPE_MasterReferDetail.enumDisplayName.Type.ToString).Value = ADV_EDIT_MASTERREFER_DISPLAY Then
+            If rowKey.Cells(frmPE_MasterReferDetail.enumDisplayName.Type.ToString).Value = ADV_EDIT_MASTERREFER_DISPLAY Or rowKey.Cells(frmPE_MasterReferDetail.enumDisplayName.Type.ToString).Value = ADV_EDIT_MASTERREFER_KEYDISPLAY Then
                 displayRowSetting(rowKey, ADV_EDIT_MASTERREFER_KEYDISPLAY)
             Else
                 displayRowSetting(rowKey, ADV_EDIT_MASTERREFER_KEY)
@@ -1084,8 +1085,8 @@ Public Class frmPE_MasterReferDetail
 
             dgvDisplay.Sort(dgvDisplay.Columns(frmPE_MasterReferDetail.enumDisplayName.Number.ToString), System.ComponentModel.ListSortDirection.Ascending)
 
-            ' displayRowSetting blanked the captions, so the title boxes are written back into the
-            ' rows.
+            ' displayRowSetting blanked the captions of the rows whose role changed, so the title
+            ' boxes are written back into the rows.
             txtKeyColumnTitle_TextChanged(Nothing, Nothing)
             txtDspColumnTitle_TextChanged(Nothing, Nothing)
         End If
@@ -1105,7 +1106,7 @@ Public Class frmPE_MasterReferDetail
         Query = Nothing
         If Not rowDsp Is Nothing Then
 
-            If rowDsp.Cells(frmPE_MasterReferDetail.enumDisplayName.Type.ToString).Value = ADV_EDIT_MASTERREFER_KEY Then
+            If rowDsp.Cells(frmPE_MasterReferDetail.enumDisplayName.Type.ToString).Value = ADV_EDIT_MASTERREFER_KEY Or rowDsp.Cells(frmPE_MasterReferDetail.enumDisplayName.Type.ToString).Value = ADV_EDIT_MASTERREFER_KEYDISPLAY Then
                 Call displayRowSetting(rowDsp, ADV_EDIT_MASTERREFER_KEYDISPLAY)
             Else
                 displayRowSetting(rowDsp, ADV_EDIT_MASTERREFER_DISPLAY)
@@ -1134,10 +1135,10 @@ Public Class frmPE_MasterReferDetail
         Dim rowSearch As DataGridViewRow
         rowSearch = Query3.ElementAtOrDefault(0)
         Query3 = Nothing
-        ' The display column's search row becomes visible and every other search row hidden with a
-        ' blank caption. The caption handlers below then write the title boxes into the key and
-        ' display rows.
-        If Not rowSearch Is Nothing Then
+        ' On a selection (not on the save, which passes no sender) the display column's search row
+        ' becomes visible and every other search row hidden with a blank caption. The caption
+        ' handlers below then write the title boxes into the key and display rows.
+        If Not rowSearch Is Nothing And Not sender Is Nothing Then
             rowSearch.Cells(frmPE_MasterReferDetail.enumSearchName.Visible.ToString).Value = ADV_EDIT_MASTERREFER_YES
             rowSearch.Cells(frmPE_MasterReferDetail.enumSearchName.ItemName.ToString).Value = ADV_EDIT_MASTERREFER_VALUE
             'その他はクリア
@@ -1180,7 +1181,9 @@ Public Class frmPE_MasterReferDetail
 
         ' Defaults per role. Key is 25% and display 75%, which together fill 100%, the same width
         ' a single Key+display row gets. The order values are 1 for the key or Key+display row, 2
-        ' for the display row and 9999 for unused rows. Nowrap is on only for a key-only row.
+        ' for the display row and 9999 for unused rows. Nowrap is on only for a key-only row. A row
+        ' that already holds the role keeps its values.
+        If robjRow.Cells(frmPE_MasterReferDetail.enumDisplayName.Type.ToString).Value = vstrType Then Exit Sub
         Select Case vstrType
 
             Case ADV_EDIT_MASTERREFER_KEY
