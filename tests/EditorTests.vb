@@ -95,6 +95,17 @@ Public Class EditorTests
         objClone.GetControls(False)(1).pobjCtrl.pstrTitle = "変更"
         Assert.Equal("A_1", objForm.GetControls(False)(1).pobjCtrl.pstrTitle)
         Assert.NotSame(objForm.pobjBlock(2).pobjBlock, objClone.pobjBlock(2).pobjBlock)
+        ' ラベルの複製はスタイルを共有しない
+        Dim objLabel = CType(objForm.pobjBlock(1).pobjBlock, clsBlockLabel)
+        objLabel.pobjLabelStyle.pstrLblBgColor = "#FFFFFF"
+        objLabel.Clone().pobjLabelStyle.pstrLblBgColor = "#000000"
+        Assert.Equal("#FFFFFF", objLabel.pobjLabelStyle.pstrLblBgColor)
+        ' マスタ設定の複製は認証方式も写す
+        Dim objMaster As New clsAdvMasterData With {.pshtMasterType = 1, .pstrDBName = "S", .pstrDataBaseName = "D",
+            .penumRefAuthType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.AuthWindows}
+        Dim objMasterClone As clsAdvMasterData = Nothing
+        objMaster.mClone(objMasterClone)
+        Assert.Equal("Provider=SQLOLEDB;server=S;Integrated Security=SSPI;Initial Catalog=D;", objMasterClone.pstrConnectString)
     End Sub
 
     ''' <summary>

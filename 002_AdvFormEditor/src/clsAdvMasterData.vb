@@ -285,7 +285,7 @@ Public Class clsAdvMasterData
            objMaster.pstrConnectString = pstrConnectString
            objMaster.pblnDetail = mblnDetail
            objMaster.penumTableViewType = menumTableViewType
-           objMaster.penumRefAuthType = FENDADEX.EV.AF.Form.Master.clsAdvFrmMaster.enumRefDBAuthType.AuthSQL
+           objMaster.penumRefAuthType = menumRefAuthType
            objMaster.pstrSchemaName = mstrSchemaName
        End Sub
 End Class

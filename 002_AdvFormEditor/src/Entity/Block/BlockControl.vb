@@ -618,8 +618,8 @@ Namespace Entity.Block
         'チェック内容：
         '***********************************************
         Public Function Clone() As clsBlockLabel
-            ' Copies the backing fields directly. A style that was never read is passed on as
-            ' Nothing and is created on the copy's first read.
+            ' Copies the backing fields directly, the style as a copy of its own. A style that was
+            ' never read is passed on as Nothing and is created on the copy's first read.
             Dim obj As clsBlockLabel
             obj = New clsBlockLabel
             obj.pstrID = _pstrID
@@ -627,7 +627,7 @@ Namespace Entity.Block
             obj.pstrTitle = _pstrTitle
             obj.pstrURL = _pstrURL
             obj.pblnStyleSet = _pblnStyleSet
-            obj.pobjLabelStyle = _pobjLabelStyle
+            If _pobjLabelStyle IsNot Nothing Then obj.pobjLabelStyle = _pobjLabelStyle.Clone()
             Clone = obj
         End Function
 
